@@ -308,7 +308,7 @@ Public Class AuxiliarUsuarios
 
                     fsArch.Seek(189, SeekOrigin.Begin)
                     LeerBytes(fsArch, 0, 50, LosBytes)
-                    Book = SuModulo.DEncriptar(Encadenar(LosBytes, 23), False, False)
+                    Book = SuModulo.DEncriptar(Encadenar(LosBytes, 27), False, False)
                     If Book = "Archivo de acceso, LORVIREX" Then
 
                         fsArch.Seek(486, SeekOrigin.Begin)

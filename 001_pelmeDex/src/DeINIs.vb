@@ -106,7 +106,7 @@ Public Class DeINIs
 
         TrataDatos(stSeccion, stDatoLlave, stArchivo)
 
-        i32Longitud = GetPrivateProfileString(stSeccion, stDatoLlave, vbNullString, stBuffer, 255, stArchivo)
+        i32Longitud = GetPrivateProfileString(stSeccion, stDatoLlave, "", stBuffer, 255, stArchivo)
 
         If i32Longitud <> 0 Then
             stBuffer = Left(stBuffer, i32Longitud)
