@@ -25,7 +25,7 @@ mysql -e "CREATE USER IF NOT EXISTS 'pelme'@'localhost' IDENTIFIED BY 'pelme'; G
 bash stubs/build.sh
 mkdir -p .testdata
 export LD_LIBRARY_PATH="$top/stubs/lib${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
-export ODBCSYSINI="$top/stubs" ODBCINI="$top/.testdata/odbc.ini" MONO_IOMAP=all
+export ODBCSYSINI="$top/stubs" ODBCINI="$top/.testdata/odbc.ini"
 # The library asks a web service for the public IP; here that request goes to this machine.
 export http_proxy=http://127.0.0.1:9
 conDisplay() { if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi; }

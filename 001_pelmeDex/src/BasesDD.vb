@@ -60,7 +60,7 @@ Public Class BasesDD
 
         If Right(mvarcRuta, 1) <> "\" Then mvarcRuta = mvarcRuta & "\"
 
-        cnnConexion = "Driver={Microsoft Access Driver (*.mdb, *.accdb)};Dbq=" & _
+        cnnConexion = "Driver={Microsoft Access Driver (*.mdb, *.accdb)};DBQ=" & _
                       mvarcRuta & mvarcMiBase
 
         If mvarcUsuario <> Nothing Then cnnConexion = cnnConexion & ";Uid=" & mvarcUsuario
@@ -247,7 +247,7 @@ Public Class BasesDD
                                       FileShare.ReadWrite)
             MyData.SetLength(readFile.Length)
             readFile.Read(MyData.GetBuffer(), 0, CInt(readFile.Length))
-            pBuff = MyData.GetBuffer()
+            pBuff = MyData.ToArray()
             MyData.Flush()
             readFile.Close()
             Query = cnn.CreateCommand

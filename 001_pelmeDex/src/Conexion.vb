@@ -11,7 +11,7 @@ Public Class Conexion
 	''' </summary>
 	Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" _
 	(hwndParent As Integer, fRequest As Integer, _
-	lpszDriver As String, lpszAttributes As String) As Integer
+	lpszDriver As String, lpszAttributes As Byte()) As Integer
 
 
     Private Enum Direcs As Byte
@@ -234,7 +234,7 @@ Public Class Conexion
 		sAttributes = sAttributes & "Description=" & sDescription & Chr(0)
 
 		'Remove the ODBC data source.
-		lngRet = SQLConfigDataSource(0, 3, sDriver, sAttributes)
+		lngRet = SQLConfigDataSource(0, 3, sDriver, System.Text.Encoding.UTF8.GetBytes(sAttributes & Chr(0)))
 
 
 		sAttributes = "DSN=" & sDsnName & Chr(0)
@@ -247,7 +247,7 @@ Public Class Conexion
 		sAttributes = sAttributes & "Trusted_Connection=True" & Chr(0)
 
 		'Add the ODBC data source.
-		lngRet = SQLConfigDataSource(0, 1, sDriver, sAttributes)
+		lngRet = SQLConfigDataSource(0, 1, sDriver, System.Text.Encoding.UTF8.GetBytes(sAttributes & Chr(0)))
 
 	End Sub
 

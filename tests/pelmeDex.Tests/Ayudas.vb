@@ -49,6 +49,17 @@ Public Module Ayudas
     End Function
 
     ''' <summary>
+    ''' The repository's top folder, found upwards from the test assembly.
+    ''' </summary>
+    Public Function RaizDelRepositorio() As String
+        Dim stCarpeta As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(stCarpeta, "001_pelmeDex"))
+            stCarpeta = Path.GetDirectoryName(stCarpeta.TrimEnd("/"c))
+        Loop
+        Return stCarpeta
+    End Function
+
+    ''' <summary>
     ''' A fresh empty folder under the system's temporary folder.
     ''' </summary>
     Public Function CarpetaNueva() As String
