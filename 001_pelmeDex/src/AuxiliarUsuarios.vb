@@ -439,14 +439,14 @@ Public Class AuxiliarUsuarios
                 If .LastRec(Cereza, "usuarios") = 0 Then
                     Autos = New AuxiliarUsuarios
                     With deBdD
-                        .AgregaCampo("Usuario", Autos.EscribeUsuario("SUPERVISOR"))
-                        .AgregaCampo("Nombre", Autos.EscribeNombre("ADMINISTRADOR DEL SISTEMA"))
-                        .AgregaCampo("Codigo", Autos.EscribePassword("SUPERVISOR"))
+                        .AgregaCampo("Usuario", Autos.EscribeUsuario("SUPERVISOR"), Nothing)
+                        .AgregaCampo("Nombre", Autos.EscribeNombre("ADMINISTRADOR DEL SISTEMA"), Nothing)
+                        .AgregaCampo("Codigo", Autos.EscribePassword("SUPERVISOR"), Nothing)
 
                         Dim stCeros As String = New String("S", shNumeroModulos)
 
-                        .AgregaCampo("Modulos", Autos.EscribeModulos(stCeros))
-                        .AgregaCampo("MasDatos", Autos.EscribeUsuario(vbNullString))
+                        .AgregaCampo("Modulos", Autos.EscribeModulos(stCeros), Nothing)
+                        .AgregaCampo("MasDatos", Autos.EscribeUsuario(vbNullString), Nothing)
 
                         .AgregarRegistro(Cereza, "usuarios")
                     End With

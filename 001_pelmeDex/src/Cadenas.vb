@@ -199,7 +199,7 @@ Public Class Cadenas
             Case Is < 2000000
                 ALetra = "UN MILLON " & NumeroAletras(value Mod 1000000)
             Case Is < 1000000000000
-                ALetra = NumeroAletras(Int(value / 1000000)) & " MILLONES "
+                ALetra = NumeroAletras(Int(value / 1000000)) & " MILLONES"
                 If (value - Int(value / 1000000) * 1000000) <> 0 Then _
                     ALetra = ALetra & Space(1) & NumeroAletras(value - Int(value / _
                     1000000) * 1000000)

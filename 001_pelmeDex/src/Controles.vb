@@ -127,11 +127,14 @@ Public Class Controles
     ''' <remarks></remarks>
     Sub ResaltaMaskEdit(ByVal mkeFecha As MaskedTextBox, Optional ByVal stMascara As String = "00/00/0000", Optional ByVal stFormato As String = "dd/MM/yyyy")
 
-        If IsDate(mkeFecha.Text) Then
-            mkeFecha.Text = Format(DateValue(mkeFecha.Text), stFormato)
+        ' The mask goes first: Mono's MaskedTextBox drops the text when its mask changes.
+        Dim stFecha As String = mkeFecha.Text
+        PonerMascara(mkeFecha, stMascara)
+
+        If IsDate(stFecha) Then
+            mkeFecha.Text = Format(DateValue(stFecha), stFormato)
         End If
 
-        PonerMascara(mkeFecha, stMascara)
         mkeFecha.SelectAll()
 
     End Sub
@@ -164,7 +167,8 @@ Public Class Controles
             mkeFecha.Mask = Nothing
             mkeFecha.Text = Format(fecha, stFormato)
         Else
-            mkeFecha.Text = Nothing
+            ' An empty string rather than Nothing: Mono's MaskedTextBox throws on Nothing.
+            mkeFecha.Text = ""
             PonerMascara(mkeFecha, stMascara)
         End If
 

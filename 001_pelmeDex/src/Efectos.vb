@@ -41,8 +41,6 @@ Public Class Efectos
 
             g.DrawRectangle(p, r)
             p.Dispose()
-
-            g.Dispose()
         Catch ex As Exception
 
         End Try

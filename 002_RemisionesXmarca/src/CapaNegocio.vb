@@ -55,7 +55,8 @@ Public Class CapaNegocio
                 .Item(sCol, sRen).Value = frmInicial.dtgDetalle.Item(sCol, shRen).Value
             Next
             Prod = Nothing
-            For sRen = 0 To .RowCount - 1
+            ' Only the row just added: earlier rows already hold their net price and were counted.
+            For sRen = .RowCount - 1 To .RowCount - 1
                 Dim strProd As String = .Item(1, sRen).Value
                 Dim fCant As Single = .Item(2, sRen).Value
                 Dim dbPrecio As Double = .Item(4, sRen).Value

@@ -42,6 +42,15 @@ Public Module Ayudas
         Next
     End Sub
 
+    ''' <summary>
+    ''' Loads the tables of the program's schema (002_RemisionesXmarca/sql/esquema.sql); the ODBC
+    ''' driver sets the character set itself and refuses SET NAMES.
+    ''' </summary>
+    Public Sub CargarEsquema(ByVal cnn As OdbcConnection)
+        Dim lineas = File.ReadAllLines(Path.Combine(RaizDelRepositorio(), "002_RemisionesXmarca", "sql", "esquema.sql"))
+        EjecutarGuion(cnn, String.Join(vbLf, lineas.Where(Function(l) Not l.TrimStart.StartsWith("--") AndAlso Not l.StartsWith("SET NAMES"))))
+    End Sub
+
     Public Function Escalar(ByVal cnn As OdbcConnection, ByVal stSQL As String) As Object
         Using cmd As New OdbcCommand(stSQL, cnn)
             Return cmd.ExecuteScalar()
