@@ -274,3 +274,7 @@ CREATE TABLE IF NOT EXISTS defolios (
     PRIMARY KEY (Id),
     KEY DocumentoSerie (Documento, Serie, Folio)
 ) ENGINE=InnoDB DEFAULT CHARSET=utf8mb4;
+
+-- The two brands that configuracion names by default (IdMarcaXfacturas 1, IdMarcaXtickets 2);
+-- rename them to the real ones. Rows already there are kept.
+INSERT IGNORE INTO marcas (Id, Marca) VALUES (1, 'MARCA QUE SE FACTURA'), (2, 'MARCA CON TICKET');
