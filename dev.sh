@@ -39,7 +39,7 @@ test)
   for proyecto in 001_pelmeDex/example/Ejemplo.vbproj tests/*/*.Tests.vbproj; do
     dotnet build -nologo -v q "$proyecto"
   done
-  runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe
+  runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
   set +e
   conDisplay mono "$runner" tests/*/bin/Debug/net48/*.Tests.dll -parallel none -noshadow | tee .testdata/salida.txt
   rc=${PIPESTATUS[0]}
