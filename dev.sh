@@ -37,7 +37,7 @@ test)
     (cd .testdata && npm pack -q mdb@0.1.0 >/dev/null && tar xzf mdb-0.1.0.tgz package/test/fruit.mdb && mv package/test/fruit.mdb . && rm -rf package mdb-0.1.0.tgz)
   fi
   for proyecto in 001_pelmeDex/example/Ejemplo.vbproj tests/*/*.Tests.vbproj; do
-    dotnet build -nologo -v q "$proyecto"
+    dotnet build -nologo -v q -clp:ErrorsOnly "$proyecto"
   done
   runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
   set +e
@@ -45,18 +45,18 @@ test)
   rc=${PIPESTATUS[0]}
   set -e
   # The plain closing line: N passed, N failed
-  grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*, Skipped: [0-9]*' .testdata/salida.txt |
+  grep -o 'Total: *[0-9]*, Errors: *[0-9]*, Failed: *[0-9]*, Skipped: *[0-9]*' .testdata/salida.txt |
     tr -dc '0-9,\n' | awk -F, '{t+=$1; e+=$2; f+=$3; s+=$4} END {print t-e-f-s " passed, " f+e " failed"}'
   exit $rc
   ;;
 start)
   mysql -e "CREATE DATABASE IF NOT EXISTS remisiones"
   mysql remisiones < 002_RemisionesXmarca/sql/esquema.sql
-  dotnet build -nologo -v q 002_RemisionesXmarca/src/RemisionesXmarca.vbproj
+  dotnet build -nologo -v q -clp:ErrorsOnly 002_RemisionesXmarca/src/RemisionesXmarca.vbproj
   conDisplay mono 002_RemisionesXmarca/src/bin/Debug/net48/RemisionesXmarca.exe
   ;;
 example)
-  dotnet build -nologo -v q 001_pelmeDex/example/Ejemplo.vbproj
+  dotnet build -nologo -v q -clp:ErrorsOnly 001_pelmeDex/example/Ejemplo.vbproj
   conDisplay mono 001_pelmeDex/example/bin/Debug/net48/Ejemplo.exe
   ;;
 *)

@@ -91,7 +91,7 @@ Public Class CapaNegocio
                         dbImporte = dbPrecio * fCant
                         dbIVAImpAd = dbImporte * sgIEPS
                         dbIEPS += dbIVAImpAd
-                        dbPrecio += dbIVAImpAd
+                        dbPrecio += dbPrecio * sgIEPS
                     End If
                     If sgIVA > 0 Then                                                    ' NO hay que desglosar el precio
                         dbImporte = dbPrecio * fCant
@@ -210,7 +210,7 @@ Public Class CapaNegocio
                     sCant2 += 1
                 End If
             Next
-            If sCant1 = 0 Or sCant2 = 0 Then
+            If bContinuar AndAlso (sCant1 = 0 Or sCant2 = 0) Then
                 bContinuar = False
                 jlMsgBox("En esta remisión no hay productos de AMBAS marcas", "Alerta", Nothing, MessageBoxIcon.None, 0, 1, 2, True)
             End If
