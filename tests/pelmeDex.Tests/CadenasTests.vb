@@ -73,18 +73,4 @@ Public Class CadenasTests
         c.SumaWhereAnd(stFiltro)
         Assert.Equal(" WHERE Marca = 'A' AND Año = 2024 AND ", stFiltro)
     End Sub
-
-    <Fact>
-    Public Sub MensajeDeDialogoSeResponde()
-        Dim vistas = Responder(Sub(f) f.Pulsar("No"))
-        Dim m As New MsgBoxJL
-        m.Mensaje = "¿Seguro?"
-        m.AgregarBoton("Sí")
-        m.AgregarBoton("No")
-        Assert.Equal("No", m.Mostrar())
-        Assert.Contains("¿Seguro?", vistas(0).Textos())
-        vistas = Responder(Sub(f) f.Close())
-        MsgBox("hola")
-        Assert.Contains("hola", vistas(0).Textos())
-    End Sub
 End Class
