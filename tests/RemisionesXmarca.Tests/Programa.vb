@@ -75,28 +75,11 @@ Public Module Programa
     End Sub
 
     ''' <summary>
-    ''' Like Responder, but hands accion only the dialog of that type (or whose texts hold stCual),
-    ''' leaving alone the other forms open meanwhile (splash, main window). Gives up after 60 s.
+    ''' Responder for one dialog of that type (or whose texts hold stCual), leaving alone the other
+    ''' forms open meanwhile (the main window).
     ''' </summary>
     Public Function Esperar(ByVal stCual As String, ByVal accion As Action(Of Form)) As List(Of Form)
-        Dim previas As New List(Of Form)(Application.OpenForms.Cast(Of Form))
-        Dim atendidas As New List(Of Form)
-        Dim limite As Date = Now.AddSeconds(60)
-        Dim reloj As New Timer With {.Interval = 150}
-        AddHandler reloj.Tick, Sub()
-                                   If Now > limite Then reloj.Stop()
-                                   For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If frm.Visible AndAlso Not previas.Contains(frm) AndAlso
-                                          (frm.GetType.Name = stCual OrElse frm.Textos().Contains(stCual)) Then
-                                           reloj.Stop()
-                                           atendidas.Add(frm)
-                                           accion(frm)
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-        reloj.Start()
-        Return atendidas
+        Return Responder(accion, 1, stCual)
     End Function
 
     ''' <summary>

@@ -80,16 +80,20 @@ Public Module Ayudas
     ''' <summary>
     ''' Starts a timer that waits for a form that was not open when it was started (a dialog about
     ''' to be shown; the splash, which only informs, is passed over), then hands it to accion, up to
-    ''' veces forms. The returned list gathers the forms answered. accion asserts nothing: an
+    ''' veces forms; with stCual, only a form of that type or whose texts hold it. Gives up after
+    ''' 60 s. The returned list gathers the forms answered. accion asserts nothing: an
     ''' exception inside a timer would end in the message loop, not in the test.
     ''' </summary>
-    Public Function Responder(ByVal accion As Action(Of Form), Optional ByVal veces As Integer = 1) As List(Of Form)
+    Public Function Responder(ByVal accion As Action(Of Form), Optional ByVal veces As Integer = 1, Optional ByVal stCual As String = Nothing) As List(Of Form)
         Dim previas As New List(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim atendidas As New List(Of Form)
+        Dim limite As Date = Now.AddSeconds(60)
         Dim reloj As New Timer With {.Interval = 150}
         AddHandler reloj.Tick, Sub()
+                                   If Now > limite Then reloj.Stop()
                                    For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If frm.Visible AndAlso Not TypeOf frm Is frmSplash AndAlso Not previas.Contains(frm) AndAlso Not atendidas.Contains(frm) Then
+                                       If frm.Visible AndAlso Not TypeOf frm Is frmSplash AndAlso Not previas.Contains(frm) AndAlso Not atendidas.Contains(frm) AndAlso
+                                          (stCual Is Nothing OrElse frm.GetType.Name = stCual OrElse frm.Textos().Contains(stCual)) Then
                                            atendidas.Add(frm)
                                            If atendidas.Count >= veces Then reloj.Stop()
                                            accion(frm)
