@@ -314,7 +314,8 @@ Public Class AuxiliarUsuarios
                         fsArch.Seek(486, SeekOrigin.Begin)
                         LeerBytes(fsArch, 0, 50, LosBytes)
                         Book = SuModulo.DEncriptar(Encadenar(LosBytes, 8), False, False)
-                        If Book = Serie Then
+                        ' A drive whose serial cannot be read matches no file: Nothing would equal an empty block.
+                        If Serie <> Nothing AndAlso Book = Serie Then
                             SerieUnidad = Serie
 
                             fsArch.Seek(72, SeekOrigin.Begin)

@@ -191,7 +191,13 @@ Public Class ConexionTests
             ' The drive's serial cannot be read here, so the file does not match its drive
             Assert.Equal(3, deAux.AccesoElectronico(stNombre, u, p, v, s))
             Assert.Null(u)
+            ' nor does a file whose serial block is blank
             Dim bytes As Byte() = File.ReadAllBytes("/:\" & stNombre)
+            For i = 486 To 493
+                bytes(i) = 32
+            Next
+            File.WriteAllBytes("/:\" & stNombre, bytes)
+            Assert.Equal(3, deAux.AccesoElectronico(stNombre, u, p, v, s))
             bytes(189) = 0
             File.WriteAllBytes("/:\" & stNombre, bytes)
             Assert.Equal(2, deAux.AccesoElectronico(stNombre, u, p, v, s))
