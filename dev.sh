@@ -26,9 +26,13 @@ bash stubs/build.sh
 mkdir -p .testdata
 export LD_LIBRARY_PATH="$top/stubs/lib${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
 export ODBCSYSINI="$top/stubs" ODBCINI="$top/.testdata/odbc.ini"
-# The library asks a web service for the public IP; here that request goes to this machine.
-export http_proxy=http://127.0.0.1:9
-conDisplay() { if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi; }
+# The library asks a web service for the public IP; in the Mono runs alone (never dotnet or NuGet)
+# that request goes through http_proxy to the stand-in stubs/lib/ippublica on this machine.
+read -r puerto_ip _ < <(stubs/lib/ippublica $$)
+conDisplay() {
+  if [ -n "${DISPLAY:-}" ]; then http_proxy=http://127.0.0.1:$puerto_ip "$@"
+  else http_proxy=http://127.0.0.1:$puerto_ip xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi
+}
 
 case "$what" in
 test)

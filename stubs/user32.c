@@ -1,9 +1,10 @@
 /*
  * Stand-in for Windows user32: ReleaseCapture and SendMessage, as declared by
  * pelmeDex (deFormularios.vb, Yformularios.vb) to let the user drag or resize
- * borderless forms. Under X11 the window manager does that work, so these
- * only return. Mono maps "user32.DLL" to this library through
- * pelmeDex.dll.config.
+ * borderless forms. A plain stand-in: both only return, and nothing asks a
+ * window manager to move or size the window, so dragging a frame's title or
+ * edge moves and sizes nothing here (on Windows these calls do it). Mono maps
+ * "user32.DLL" to this library through pelmeDex.dll.config.
  */
 #include <stdint.h>
 

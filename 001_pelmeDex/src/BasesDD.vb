@@ -58,7 +58,7 @@ Public Class BasesDD
     Public Function AbrirAccess(ByRef BD As System.Data.Odbc.OdbcConnection) As Object
         Dim cnnConexion As String
 
-        If Right(mvarcRuta, 1) <> "\" Then mvarcRuta = mvarcRuta & "\"
+        If Right(mvarcRuta, 1) <> IO.Path.DirectorySeparatorChar Then mvarcRuta = mvarcRuta & IO.Path.DirectorySeparatorChar
 
         cnnConexion = "Driver={Microsoft Access Driver (*.mdb, *.accdb)};DBQ=" & _
                       mvarcRuta & mvarcMiBase
@@ -630,7 +630,7 @@ Public Class BasesDD
 
             miComando.Parameters.Clear()
 
-            If stTipo = "C" Or stTipo = "B" Then
+            If stTipo = "C" Or stTipo = "B" Or stTipo = "R" Then
                 strConsu = strConsu & "?"
                 miComando.Parameters.AddWithValue("@Contenido", CStr(vValor))
 

@@ -13,8 +13,8 @@ Public Class CamposBinPZ
         Dim Registros As System.Data.Odbc.OdbcDataReader = Nothing
         If deBdD.AbrirConsulta(Registros, laConn, laTabla & " WHERE " & campoLlave & " = '" & Replace(stArchivoRpt, "'", "''") & "' ORDER BY " & campoNumero, "*") Then
 
-            If Right(enQueRuta, 1) <> "\" Then
-                enQueRuta = enQueRuta & "\"
+            If Right(enQueRuta, 1) <> IO.Path.DirectorySeparatorChar Then
+                enQueRuta = enQueRuta & IO.Path.DirectorySeparatorChar
             End If
             ' A String equal to Nothing is also true for "", so an empty name also falls back to
             ' stArchivoRpt.

@@ -61,7 +61,7 @@ Partial Class frmEditor
         Me.Controls.Add(Me.btnAceptar)
         Me.Controls.Add(Me.artEditor)
         Me.Name = "frmEditor"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "Editor de texto"
         Me.ResumeLayout(False)
 

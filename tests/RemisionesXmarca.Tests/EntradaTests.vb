@@ -29,7 +29,7 @@ Public Class EntradaTests
             Assert.Equal("SUPERVISOR", cApp.ClaveUser)
             Assert.Equal("Remisiones por marca - SUPERVISOR", frm.Text)
             Assert.Equal("1", Filas(cnn, "SELECT COUNT(*) FROM usuarios"))
-            Assert.Equal("SUPERVISOR|1|1|1", Filas(cnn, "SELECT Usuario, Conectado, FechaIngreso = CURDATE(), FechaSalida IS NULL FROM usuariosconectados"))
+            Assert.Equal("SUPERVISOR|1|1|1|127.0.0.1", Filas(cnn, "SELECT Usuario, Conectado, FechaIngreso = CURDATE(), FechaSalida IS NULL, IP FROM usuariosconectados"))
         Finally
             Cerrar(frm)
         End Try

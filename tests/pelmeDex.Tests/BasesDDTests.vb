@@ -135,24 +135,23 @@ Public Class BasesDDTests
                       "INSERT INTO reportes VALUES ('r.rpt', 2, 'mundo'), ('r.rpt', 1, 'hola '), ('otro', 1, 'x')")
         Dim stCarpeta As String = CarpetaNueva()
         Dim camposBin As New CamposBinPZ
-        ' The folder gets a backslash appended, which here is part of the file name
         Assert.True(camposBin.ExtraeRPT(deBdD, "r.rpt", cnn, "reportes", "Nombre", "Numero", "Trozo", stCarpeta, "salida.rpt"))
-        Assert.Equal("hola mundo", File.ReadAllText(stCarpeta & "\salida.rpt"))
-        Assert.False(File.Exists(stCarpeta & "\TmpRpt_.bnr"))
+        Assert.Equal({Path.Combine(stCarpeta, "salida.rpt")}, Directory.GetFiles(stCarpeta))
+        Assert.Equal("hola mundo", File.ReadAllText(Path.Combine(stCarpeta, "salida.rpt")))
         Assert.False(camposBin.ExtraeRPT(deBdD, "nada", cnn, "reportes", "Nombre", "Numero", "Trozo", stCarpeta))
     End Sub
 
     <Fact>
     Public Sub AbrirAccessLeeUnArchivoMdb()
-        ' Dbq is the folder, a backslash and the file name; on Linux the backslash is part of the name
         Dim stCarpeta As String = CarpetaNueva()
-        File.Copy(Path.Combine(RaizDelRepositorio(), ".testdata", "fruit.mdb"), stCarpeta & "\fruit.mdb")
+        File.Copy(Path.Combine(RaizDelRepositorio(), ".testdata", "fruit.mdb"), Path.Combine(stCarpeta, "fruit.mdb"))
         Dim acc As New BasesDD
         acc.cRuta = stCarpeta
         acc.cMiBase = "fruit.mdb"
         Dim cnnAcc As OdbcConnection = Nothing
+        Responder(Sub(f) f.Close(), stCual:="fruit.mdb")
         Assert.True(acc.AbrirAccess(cnnAcc))
-        Assert.Contains("DBQ=" & stCarpeta & "\fruit.mdb;", acc.SentenciaSQL)
+        Assert.Contains("DBQ=" & Path.Combine(stCarpeta, "fruit.mdb") & ";", acc.SentenciaSQL)
         Dim dr As OdbcDataReader = Nothing
         Assert.True(acc.EjecutarConsulta(dr, cnnAcc, "SELECT * FROM Fruit"))
         acc.CerrarBdD(cnnAcc)

@@ -39,11 +39,13 @@ Public Class ConfiguracionTests
         deBdD.GrabaDato("IVA", 8, cnn)
         deBdD.GrabaDato("ACTIVO", False, cnn)
         deBdD.GrabaDato("CIERRE", #1/15/2027#, cnn)
+        deBdD.GrabaDato("FONDO", "0,128,0", cnn)
         Assert.Null(deBdD.GrabaDato("NO_EXISTE", "x", cnn))
         Assert.Equal("Sucursal", deBdD.LeeDato("NOMBRE", cnn))
         Assert.Equal(8.0, deBdD.LeeDato("IVA", cnn))
         Assert.Equal(False, deBdD.LeeDato("ACTIVO", cnn))
         Assert.Equal(#1/15/2027#, deBdD.LeeDato("CIERRE", cnn))
+        Assert.Equal(Color.FromArgb(0, 128, 0), deBdD.LeeDato("FONDO", cnn))
     End Sub
 
     Private Function ArbolCargado(ByVal stModulos As String) As TreeView

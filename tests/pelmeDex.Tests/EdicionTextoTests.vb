@@ -42,8 +42,18 @@ Public Class EdicionTextoTests
             Assert.True(edicion.EditarTexto())
             Assert.Equal("Línea 1" & vbCrLf & "Línea 2", File.ReadAllText(stArchivo))
             Assert.Equal("Línea 1" & vbCrLf & "Línea 2", edicion.Contenido)
-            ' The editor's place is kept in the configuration file.
-            Assert.True(New DeINIs().ExisteSeccionOllave(stIni, "frmEditor", "Anchura"))
+            ' The editor's place is kept in the configuration file and it reopens there.
+            Dim ini As New DeINIs
+            Assert.True(ini.ExisteSeccionOllave(stIni, "frmEditor", "Anchura"))
+            ini.EscribeIni("frmEditor", "Izquierda", "60", stIni)
+            ini.EscribeIni("frmEditor", "Arriba", "70", stIni)
+            Dim lugar As Point
+            Responder(Sub(f)
+                          lugar = f.Location
+                          f.Pulsar("btnCancelar")
+                      End Sub)
+            edicion.EditarTexto()
+            Assert.Equal(New Point(60, 70), lugar)
         Finally
             Directory.Delete(stCarpeta, True)
         End Try

@@ -13,9 +13,10 @@ Public Class EquipoTests
     End Sub
 
     <Fact>
-    Public Sub SinRedNiWMIdevuelveNothing()
+    Public Sub IPdelServicioYsinWMIningunaSerie()
         Dim eq As New Equipo
-        Assert.Null(eq.IPpublica())
+        ' dev.sh points the request at the stand-in stubs/ippublica.c, which answers the caller's address
+        Assert.Equal("127.0.0.1", eq.IPpublica())
         Assert.Null(eq.SerieDD("C"))
         Assert.Null(eq.SerieDD(""))
     End Sub
