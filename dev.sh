@@ -30,8 +30,8 @@ export ODBCSYSINI="$top/stubs" ODBCINI="$top/.testdata/odbc.ini"
 # that request goes through http_proxy to the stand-in stubs/lib/ippublica on this machine.
 read -r puerto_ip _ < <(stubs/lib/ippublica $$)
 conDisplay() {
-  if [ -n "${DISPLAY:-}" ]; then http_proxy=http://127.0.0.1:$puerto_ip "$@"
-  else http_proxy=http://127.0.0.1:$puerto_ip xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi
+  if [ -z "${DISPLAY:-}" ]; then set -- xvfb-run -a -s "-screen 0 1280x1024x24" "$@"; fi
+  http_proxy=http://127.0.0.1:$puerto_ip "$@"
 }
 
 case "$what" in
