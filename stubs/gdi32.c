@@ -1,6 +1,7 @@
 /*
- * Stand-in for Windows Gdi32: CreateRoundRectRgn, as declared by pelmeDex
- * (Efectos.vb), which hands the result to System.Drawing.Region.FromHrgn.
+ * Stand-in for Windows Gdi32: CreateRoundRectRgn and DeleteObject, as declared
+ * by pelmeDex (Efectos.vb), which hands the region to
+ * System.Drawing.Region.FromHrgn and then deletes it.
  * Mono's System.Drawing keeps regions as libgdiplus GpRegion handles and
  * FromHrgn copies the GpRegion it is given, so the "HRGN" returned here is a
  * GpRegion built with libgdiplus. Mono maps "Gdi32.dll" to this library
@@ -30,6 +31,7 @@ GpStatus GdipAddPathRectangle(GpPath *path, float x, float y, float width, float
 GpStatus GdipClosePathFigure(GpPath *path);
 GpStatus GdipCreateRegionPath(GpPath *path, GpRegion **region);
 GpStatus GdipDeletePath(GpPath *path);
+GpStatus GdipDeleteRegion(GpRegion *region);
 
 /* Region of the rectangle (left, top)-(right, bottom), right and bottom
    excluded, with corners rounded by ellipses ew wide and eh high; NULL on
@@ -73,4 +75,11 @@ void *CreateRoundRectRgn(int left, int top, int right, int bottom, int ew, int e
         region = NULL;
     GdipDeletePath(path);
     return region;
+}
+
+/* Frees a region made by CreateRoundRectRgn (the only objects handed out
+   here); nonzero on success, as Windows. */
+int DeleteObject(void *object)
+{
+    return object != NULL && GdipDeleteRegion(object) == Ok;
 }

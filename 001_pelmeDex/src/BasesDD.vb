@@ -16,6 +16,8 @@ Public Class BasesDD
     Public Structure Campos
         Dim Campo As String
         Dim Valor As String
+        ' Value of a delimited field, passed as the parameter that Valor ("?") stands for
+        Dim Parametro As String
     End Structure
 
     Private clnCampos As Collection
@@ -333,6 +335,7 @@ Public Class BasesDD
         For Each miEle In clnCampos
             miCampo = miEle
             stSQL = stSQL & miCampo.Campo & "=" & miCampo.Valor
+            If miCampo.Parametro IsNot Nothing Then miComando.Parameters.AddWithValue("@" & miCampo.Campo, miCampo.Parametro)
 
             If intContador < clnCampos.Count Then stSQL = stSQL & ","
 
@@ -360,7 +363,13 @@ Public Class BasesDD
 
         miEle.Campo = Campo
         Valor = Replace(Valor, "'", """")    ' Reemplaza comillas simples por dobles
-        miEle.Valor = stDelimitador & Valor & stDelimitador
+        ' A delimited value goes as a parameter; an undelimited one (number or expression) stays in the SQL
+        If stDelimitador <> Nothing Then
+            miEle.Valor = "?"
+            miEle.Parametro = Valor & ""
+        Else
+            miEle.Valor = Valor
+        End If
         clnCampos.Add(miEle)
     End Sub
 
@@ -383,6 +392,7 @@ Public Class BasesDD
             miCampo = miEle
             stCampos = stCampos & miCampo.Campo
             stValores = stValores & miCampo.Valor
+            If miCampo.Parametro IsNot Nothing Then miComando.Parameters.AddWithValue("@" & miCampo.Campo, miCampo.Parametro)
 
             If intContador < clnCampos.Count Then
                 stCampos = stCampos & ","
@@ -517,17 +527,19 @@ Public Class BasesDD
     End Function
 
     Public Sub ExtraerArchivoBLOB(ByVal MyData() As Byte, ByVal stArchivo As String)
+        Dim writeFile As FileStream = Nothing
         Try
 
             Dim readFile As Long = MyData.Length()
-            Dim writeFile As New FileStream(stArchivo, FileMode.Create, _
+            writeFile = New FileStream(stArchivo, FileMode.Create, _
                                             FileAccess.Write)
             writeFile.Write(MyData, 0, CInt(readFile))
             writeFile.Close()
 
             writeFile = Nothing
         Catch ex As Exception
-
+            If writeFile IsNot Nothing Then writeFile.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Error")
         End Try
 
 
@@ -566,7 +578,7 @@ Public Class BasesDD
         If Not MiClone.Read() Then
             strConsu = "INSERT INTO " & stTabla & " (Dato, Contenido, Tipo, Comentario) VALUES(?,"
 
-            If stTipo.ToUpper = "C" Or stTipo = "B" Or stTipo = "R" Then
+            If stTipo.ToUpper = "C" Or stTipo.ToUpper = "B" Or stTipo.ToUpper = "R" Or stTipo.ToUpper = "S" Or stTipo.ToUpper = "T" Then
                 strConsu = strConsu & "?"
                 objContenido = CStr(vValor)
                 blContenido = True
@@ -576,7 +588,7 @@ Public Class BasesDD
                 objContenido = vValor
                 blContenido = True
 
-            ElseIf stTipo.ToUpper = "F" Or stTipo = "D" Then
+            ElseIf stTipo.ToUpper = "F" Or stTipo.ToUpper = "D" Then
                 If IsDate(vValor) Then
                     strConsu = strConsu & "'" & Format(vValor, "yyyy-MM-dd") & "'"
                 Else
@@ -630,7 +642,7 @@ Public Class BasesDD
 
             miComando.Parameters.Clear()
 
-            If stTipo = "C" Or stTipo = "B" Or stTipo = "R" Then
+            If stTipo = "C" Or stTipo = "B" Or stTipo = "R" Or stTipo = "S" Or stTipo = "T" Then
                 strConsu = strConsu & "?"
                 miComando.Parameters.AddWithValue("@Contenido", CStr(vValor))
 
@@ -677,6 +689,7 @@ Public Class BasesDD
         mvSentenciaSQL = "SHOW DATABASES LIKE '" & stBaseDD & "'"
 
         If EjecutarConsulta(miLector, BD, mvSentenciaSQL) Then blExisteBdD = True
+        miLector.Close()
 
         HayBaseDD = blExisteBdD
     End Function
@@ -698,6 +711,7 @@ Public Class BasesDD
                 Exit While
             End If
         End While
+        miLector.Close()
 
         HayTabla = blExisteTabla
     End Function

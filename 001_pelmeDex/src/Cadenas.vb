@@ -25,7 +25,7 @@ Public Class Cadenas
         Dim i16Un As Short
         Dim stLinea As String
 
-        i16Un = CShort((Monto - Int(Monto)) * 100)
+        i16Un = CShort(Math.Abs(Monto - Fix(Monto)) * 100)
         stLinea = "(" & NumeroAletras(Monto) & Space(1) & NombreMoneda & _
                     Space(1) & i16Un.ToString.PadLeft(2, "0") & "/" & _
                     Fracciones & Space(1) & AbreviaturaMoneda & ")"
@@ -112,9 +112,11 @@ Public Class Cadenas
         Dim ALetra As String
 
         ' Asigna parte entera
-        value = Int(value)
+        value = Fix(value)
 
         Select Case value
+            Case Is < 0
+                ALetra = "MENOS " & NumeroAletras(-value)
             Case 0
                 ALetra = "CERO"
             Case 1

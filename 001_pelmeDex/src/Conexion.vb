@@ -23,8 +23,8 @@ Public Class Conexion
     End Enum
 
     ''' <summary>
-    ''' CreateSubKey opens the key, or creates it when missing. An error from SetValue is ignored
-    ''' and the key is still closed.
+    ''' CreateSubKey opens the key, or creates it when missing; Nothing is written as an empty
+    ''' value. An error from SetValue is ignored and the key is still closed.
     ''' </summary>
     Private Sub GrabarCadena(ByVal stRuta As String, ByVal stValorRegistro As String, ByVal stDato As String, Optional ByVal byDireccion As Direcs = Direcs.CURRENT_USER)
         Dim rkRegistro As Microsoft.Win32.RegistryKey = Nothing
@@ -43,7 +43,7 @@ Public Class Conexion
 
         Try
             'Aquí añadimos los objetos.
-            rkRegistro.SetValue(stValorRegistro, stDato)
+            rkRegistro.SetValue(stValorRegistro, stDato & "")
         Catch ex As Exception
 
         End Try
@@ -197,7 +197,8 @@ Public Class Conexion
                         Exit Do
                     Else
                         ' Clearing the server sends the next iteration to the connection dialog,
-                        ' so a failed attempt always asks again.
+                        ' so a failed attempt always asks again; that pass makes a new splash.
+                        CerrarSplash()
                         .cRuta = Nothing
                     End If
 
@@ -253,7 +254,8 @@ Public Class Conexion
 
 	''' <summary>
 	''' A path without the ODBC.INI prefix gets it added, so "midsn" becomes
-	''' "Software\ODBC\ODBC.INI\midsn". Values go under the current user hive.
+	''' "Software\ODBC\ODBC.INI\midsn". Values go under the current user hive; the password
+	''' goes encrypted, as in the INI.
 	''' </summary>
 	Public Sub GuardaEnODBCs(ByVal deBdD As BasesDD, Optional ByVal stRuta As String = "Software\ODBC\ODBC.INI\myodbc3-test")
 		'deBdD  / Sistema de Base de datos
@@ -267,7 +269,7 @@ Public Class Conexion
 		GrabarCadena(stRuta, "SERVER", deBdD.cRuta)
 		GrabarCadena(stRuta, "DATABASE", deBdD.cMiBase)
 		GrabarCadena(stRuta, "UID", deBdD.cUsuario)
-		GrabarCadena(stRuta, "PWD", deBdD.cPassword)
+		GrabarCadena(stRuta, "PWD", New Criptografia().Encripta(deBdD.cPassword))
 		GrabarCadena(stRuta, "PORT", deBdD.cPuerto)
 
 	End Sub
@@ -331,6 +333,7 @@ Public Class Conexion
 
 			If .AbrirBdD(cnn, deBdD, Nothing, True) Then
 				Dim dbR As Odbc.OdbcDataReader = Nothing
+				Dim blAgregado As Boolean = False
 
 				Do While True
 					' Backslashes are doubled because MySQL treats them as escapes in string
@@ -339,8 +342,11 @@ Public Class Conexion
 						RegistraIngreso = dbR.Item("Id")
 						Exit Do
 					Else
+						' A failed insert, or a row still not found after it, ends the search with Id 0.
+						If blAgregado Then Exit Do
 						deBdD.AgregaCampo("Usuario", Usuario, "'")
-						.AgregarRegistro(cnn, "usuariosconectados")
+						blAgregado = .AgregarRegistro(cnn, "usuariosconectados")
+						If Not blAgregado Then Exit Do
 					End If
 				Loop
 

@@ -108,7 +108,7 @@ Public Class DashBoard
 				mvForm.Controls(mvNombrePanelPrincipal).Focus()
                 CallByName(mvObjProcedimientos, Procedimiento, CallType.Method, NombreBoton)
             Catch ex As Exception
-                MsgBox("Sucedió un error al intentar ejecutar el método «" & Procedimiento & "()», con el objeto «" & mvObjProcedimientos.name & "»." & vbNewLine & vbNewLine & "El método, o el objeto, es incorrecto; o tiene errores en el código.", MsgBoxStyle.Critical, "Error detectado")
+                MsgBox("Sucedió un error al intentar ejecutar el método «" & Procedimiento & "()», con el objeto «" & TypeName(mvObjProcedimientos) & "»." & vbNewLine & vbNewLine & "El método, o el objeto, es incorrecto; o tiene errores en el código.", MsgBoxStyle.Critical, "Error detectado")
             End Try
 
 		End If
@@ -246,6 +246,7 @@ Public Class DashBoard
 			b = mBotones(a)
 			Contenedor = b.Parent
 			Contenedor.Controls.Remove(b)
+			b.Dispose()
 		Next
 
 		' The next CrearBoton starts again at index 0, so layout restarts below the logo panel.

@@ -16,6 +16,8 @@ Public Class DeINIs
         stSeccion = Replace(stSeccion, "[", Nothing)
         stSeccion = Replace(stSeccion, "]", Nothing)
         If InStr(stArchivo, ".") = 0 Then stArchivo = stArchivo & ".ini"
+        ' A bare name is taken from the program's folder
+        If IO.Path.GetFileName(stArchivo) = stArchivo Then stArchivo = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, stArchivo)
 
     End Sub
     ''' <summary>
@@ -71,7 +73,7 @@ Public Class DeINIs
 
                         iPunt = InStr(staux, "=")
                         If iPunt > 0 Then
-                            staux = Left(staux, iPunt - 1)
+                            staux = Trim(Left(staux, iPunt - 1))
                             If LCase(staux) = LCase(Llave) Then
                                 blAux = True
                                 Exit Do

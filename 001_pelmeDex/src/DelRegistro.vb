@@ -82,9 +82,13 @@ Public Class DelRegistro
                         Exit For
                     End If
                 Catch ex As Exception
+                Finally
+                    If regPath IsNot Nothing Then regPath.Close()
                 End Try
             Next
         Catch ex As Exception
+        Finally
+            If regTmp IsNot Nothing Then regTmp.Close()
         End Try
         Return entrega
     End Function
@@ -100,6 +104,8 @@ Public Class DelRegistro
             Try
                 entrega = regTmp.GetValue(stDato).ToString()
             Catch ex As Exception
+            Finally
+                If regTmp IsNot Nothing Then regTmp.Close()
             End Try
         End If
 

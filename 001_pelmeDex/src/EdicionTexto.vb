@@ -65,17 +65,19 @@ Public Class EdicionTexto
         Dim formlario As deFormularios
         Dim frm As New frmEditor
         With frm
+            If mvFondoVentana <> Nothing Then .BackColor = mvFondoVentana
             formlario = New deFormularios
             With formlario
                 .Formulario = frm
                 ' Without frame buttons, the editor has to close itself.
                 .Botones = False
-                If Not IsNothing(mvFondoTitulo) Then
+                If mvFondoTitulo <> Nothing Then
                     .FondoTitulo = System.Drawing.ColorTranslator.ToWin32(mvFondoTitulo)
                 End If
                 ' The frame is drawn before the coordinates are read, so the saved size is applied
                 ' to the borderless form.
                 .BordeFormulario()
+                If mvLetrasTitulo <> Nothing Then frm.Controls("lbTitulo").ForeColor = mvLetrasTitulo
                 ' Comparing with Nothing also treats an empty string as unset.
                 If mvArchivoConfig <> Nothing Then
                     .LeerCoordenadas(frm, mvArchivoConfig)

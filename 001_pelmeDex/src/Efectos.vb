@@ -7,6 +7,7 @@ Public Class Efectos
      Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, _
      ByVal nWidthEllipse As Integer, ByVal nHeightEllipse As Integer) _
      As IntPtr
+    Private Declare Function DeleteObject Lib "Gdi32.dll" (ByVal hObject As IntPtr) As Boolean
 
 
     ''' <summary>
@@ -41,6 +42,7 @@ Public Class Efectos
 
             g.DrawRectangle(p, r)
             p.Dispose()
+            lgb.Dispose()
         Catch ex As Exception
 
         End Try
@@ -51,7 +53,10 @@ Public Class Efectos
     ''' every size to 32767.
     ''' </summary>
     Public Function RedondearBordes(ByVal Ancho As Short, ByVal Alto As Short, ByVal FactorAncho As Short, ByVal FactorAlto As Short) As System.Drawing.Region
-        Return Region.FromHrgn(CreateRoundRectRgn(0, 0, Ancho, Alto, FactorAncho, FactorAlto))
+        ' FromHrgn copies the native region, which is then deleted
+        Dim hRgn As IntPtr = CreateRoundRectRgn(0, 0, Ancho, Alto, FactorAncho, FactorAlto)
+        RedondearBordes = Region.FromHrgn(hRgn)
+        DeleteObject(hRgn)
     End Function
 
 End Class

@@ -43,6 +43,7 @@ Public Class CamposBinPZ
             If File.Exists(rutaTMP) Then File.Delete(rutaTMP)
             ExtraeRPT = File.Exists(conOtroNombre)
         End If
+        Registros.Close()
         Return ExtraeRPT
     End Function
 End Class

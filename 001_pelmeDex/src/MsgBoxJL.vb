@@ -519,6 +519,8 @@ Public Class MsgBoxJL
             lblSegundos.Top = oBoton.Top
 
             oBoton.Visible = True
+            ' Removed first, so a second Mostrar of the same instance does not add it twice.
+            RemoveHandler oBoton.Click, AddressOf EventoClick
             AddHandler oBoton.Click, AddressOf EventoClick
             WinMsg.Controls.Add(oBoton)
             PosLeftBoton = PosLeftBoton - (oBoton.Width + 12)
@@ -527,8 +529,9 @@ Public Class MsgBoxJL
 
         ' BotonConFoco must lie between 1 and the button count, or ArrayList throws
         ' ArgumentOutOfRangeException.
+        ' The form is still hidden, so the button is made the active control it focuses on showing.
         oBoton = alstBotones.Item(mvBotonConFoco - 1)
-        oBoton.Focus()
+        WinMsg.ActiveControl = oBoton
 
         ' Values that share a number (Error/Stop/Hand, Exclamation/Warning, Asterisk/Information)
         ' go to the first matching Case.
@@ -561,6 +564,7 @@ Public Class MsgBoxJL
         If mvSegundos > 0 Then
             lblSegundos.BackColor = LblHeader.BackColor
             ElTimer.Enabled = True
+            RemoveHandler ElTimer.Tick, AddressOf EventoTick
             AddHandler ElTimer.Tick, AddressOf EventoTick
         End If
 

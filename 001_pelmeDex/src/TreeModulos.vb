@@ -31,6 +31,7 @@ Public Class TreeModulos
                 End If
             End While
         End If
+        rst1.Close()
     End Sub
     Private Sub MarcaDesmarcaHijos(ByVal NodoPadre As TreeNode, ByVal blValor As Boolean)
         Dim intIndex As Short

@@ -78,9 +78,9 @@ Public Class deFormularios
 
             If Not IsNothing(btnCerrar) Then
                 With btnCerrar
+                    .Width = 29
                     .Left = frmMDI.Width - .Width - 5
                     .Top = 1
-                    .Width = 29
                     .Height = 23
                     .Visible = True
                 End With

@@ -471,7 +471,9 @@ Public Class CapaNegRemisiones
                 inIDPartNvo = deBdD.LastId(cApp.cnn, "remisionesdetalle", "AutoInc")
                 'Crear Historico de almacen
                 'Devolver la mercancia del producto principal
-                lnHisto = GrabaHistoricoAlmacen(drProd, _
+                ' A line whose product is not found gets no history and no stock change.
+                lnHisto = 0
+                If drProd.HasRows Then lnHisto = GrabaHistoricoAlmacen(drProd, _
                                      0, drPartOrig("Cantidad"), Now, _
                                      "REMISION " & xVarSerie & xVarFolio.ToString & "-" & (x + 1).ToString)
                 deBdD.EjecutarSQL(deBdD, "UPDATE remisionesdetalle SET IdKardex = " & lnHisto.ToString & _

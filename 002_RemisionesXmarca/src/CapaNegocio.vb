@@ -99,6 +99,7 @@ Public Class CapaNegocio
                         dbIVA += dbIVAImpAd
                     End If
                 End If
+                Prod.Close()
             Next
             Prod = Nothing
         End With
@@ -250,7 +251,7 @@ Public Class CapaNegocio
                 ' This total is built from the header amounts, not from the detail lines.
                 .lblTotal.Text = Format(Reg("Subtotal") + Reg("IVA") + Reg("ImpuestoAd"), cApp.FormatoMoneda)
                 CargarDetalle(Reg("Id"))
-                If Not ValidarRemision(Reg) Then
+                If ValidarRemision(Reg) Then
                     .btnContinuar.Visible = True
                 End If
             End With

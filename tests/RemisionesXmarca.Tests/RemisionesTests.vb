@@ -55,7 +55,7 @@ Public Class RemisionesTests
                 frm.txtRemision.Text = caso(0)
                 Dim mensajes = Contestar(Sub() frm.btnBuscar.PerformClick(), "Aceptar")
                 Assert.True(mensajes.Count = 1 AndAlso mensajes(0).Contains(caso(1)), "A" & caso(0) & ": " & String.Join(" // ", mensajes))
-                Assert.False(frm.btnVistaPrevia.Visible)
+                Assert.False(frm.btnVistaPrevia.Visible OrElse frm.btnContinuar.Visible)
             Next
         Finally
             Cerrar(frm)
@@ -87,6 +87,30 @@ Public Class RemisionesTests
         Finally
             Cerrar(frm)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' P5: a product taken out of the catalog after the preview: its lines are still copied,
+    ''' with no stock movement for it.
+    ''' </summary>
+    <Fact>
+    Public Sub UnProductoQueYaNoEstaEnElCatalogoNoMueveExistencias()
+        Dim cnn As OdbcConnection = BaseNueva()
+        IniNuevo(BaseDelPrograma)
+        Dim frm As frmInicial = Arrancar()
+        Try
+            frm.txtSerie.Text = "A"
+            frm.txtRemision.Text = "100"
+            frm.btnBuscar.PerformClick()
+            frm.btnVistaPrevia.PerformClick()
+            Call New OdbcCommand("DELETE FROM productos WHERE Clave = 'DUL-2'", cnn).ExecuteNonQuery()
+            Assert.Equal(2, Contestar(Sub() frm.btnGenerar.PerformClick(), "Sí", "Aceptar").Count)
+        Finally
+            Cerrar(frm)
+        End Try
+        Assert.Equal("1|BEB-1|0|1 / 1|DUL-2|0|0 / 2|BEB-1|2|0 / 3|DUL-2|0|0",
+                     Filas(cnn, "SELECT Id, Producto, IdKardex, IdKardexRev FROM remisionesdetalle ORDER BY AutoInc"))
+        Assert.Equal("BEB-1|12 / BEB-1|10", Filas(cnn, "SELECT Producto, ExistenciaActual FROM historicoalmacen ORDER BY Id"))
     End Sub
 
     ''' <summary>

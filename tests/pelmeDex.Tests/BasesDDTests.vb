@@ -61,10 +61,14 @@ Public Class BasesDDTests
     End Sub
 
     <Fact>
-    Public Sub ComillasSimplesSeGuardanComoDobles()
+    Public Sub ComillasSimplesSeGuardanComoDoblesYlasDiagonalesTalCual()
         deBdD.AgregaCampo("Nombre", "D'Artagnan")
+        deBdD.AgregaCampo("Clave", "C:\nuevo")
         deBdD.AgregarRegistro(cnn, "articulos")
-        Assert.Equal("D""Artagnan", Escalar(cnn, "SELECT Nombre FROM articulos"))
+        Assert.Equal("D""Artagnan|C:\nuevo", Escalar(cnn, "SELECT CONCAT(Nombre, '|', Clave) FROM articulos"))
+        deBdD.AgregaCampo("Clave", "D:\tmp")
+        deBdD.ActualizarRegistro(cnn, "articulos")
+        Assert.Equal("D:\tmp", Escalar(cnn, "SELECT Clave FROM articulos"))
     End Sub
 
     <Fact>
@@ -118,6 +122,9 @@ Public Class BasesDDTests
         Dim stCopia As String = Path.Combine(stCarpeta, "copia.png")
         deBdD.ExtraerArchivoBLOB(bytes, stCopia)
         Assert.Equal(bytes, File.ReadAllBytes(stCopia))
+        Dim vistas = Responder(Sub(f) f.Close())
+        deBdD.ExtraerArchivoBLOB(bytes, Path.Combine(stCarpeta, "no_hay", "copia.png"))
+        Assert.Single(vistas)
         Dim pic As New PictureBox
         deBdD.MostrarBLOB(bytes, pic)
         Assert.Equal(New Size(3, 2), pic.Image.Size)

@@ -32,6 +32,8 @@ Public Class CadenasTests
         Dim c As New Cadenas
         Assert.Equal("(UN DOLARES 00/100 USD)", c.CantidadEnMoneda(1, "DOLARES", "USD"))
         Assert.Equal("(CIENTO VEINTICINCO EUROS 05/1000 EUR)", c.CantidadEnMoneda(125.05, "EUROS", "EUR", "1000"))
+        ' A refund
+        Assert.Equal("(MENOS DOCE PESOS MEXICANOS 25/100 MXN)", c.CantidadEnMoneda(-12.25))
     End Sub
 
     <Fact>

@@ -43,13 +43,15 @@ Public Class ConexionTests
         conex.CerrarSplash()
         Assert.Empty(Application.OpenForms.OfType(Of frmSplash))
 
-        ' The INI holds the values encrypted; the ODBC key of the registry gets them in clear
+        ' The INI holds the values encrypted; the ODBC key of the registry gets them in clear, all
+        ' but the password, which goes encrypted there too
         Dim ini As New DeINIs, cripto As New Criptografia
         Assert.DoesNotContain("pelme", File.ReadAllText(stIni))
         Assert.Equal("pelme", cripto.Desencripta(ini.LeeIni("Conexión", "Usuario", stIni)))
         Dim odbc = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\ODBC\ODBC.INI\myodbc3-test")
         Assert.Equal("localhost", odbc.GetValue("SERVER"))
         Assert.Equal(BaseNueva, odbc.GetValue("DATABASE"))
+        Assert.Equal("pelme", cripto.Desencripta(odbc.GetValue("PWD")))
 
         ' Next start: no dialog, and a dropped base is made again
         deBdD.EjecutarSQL(deBdD, "DROP DATABASE " & BaseNueva, False)
@@ -92,6 +94,34 @@ Public Class ConexionTests
         Assert.Equal(3, vistos.Count)
         Dim ini As New DeINIs, cripto As New Criptografia
         Assert.Equal("DATO VACIO", cripto.Desencripta(ini.LeeIni("Conexión", "Contraseña", stIni)))
+
+        ' The next start writes that empty password over the one the ODBC key held
+        Const stOdbc As String = "Software\ODBC\ODBC.INI\myodbc3-test"
+        Microsoft.Win32.Registry.CurrentUser.CreateSubKey(stOdbc).SetValue("PWD", "vieja")
+        Responder(Sub(f) If TypeOf f Is frmDatosDeConexion Then f.Pulsar("btnFin") Else f.Close(), 2)
+        Assert.False(conex.Conectar(New BasesDD, stIni))
+        Assert.Equal("", Microsoft.Win32.Registry.CurrentUser.OpenSubKey(stOdbc).GetValue("PWD"))
+    End Sub
+
+    <Fact>
+    Public Sub UnaBaseQueNoSePuedeCrearCierraElSplashYvuelveAlDialogo()
+        Dim stIni As String = Path.Combine(CarpetaNueva(), "prueba.ini")
+        Dim ini As New DeINIs, cripto As New Criptografia
+        For Each par In {({"Ruta", "localhost"}), ({"Usuario", "pelme"}), ({"Contraseña", "pelme"}), ({"Puerto", "3306"}), ({"Base de datos a usar", New String("x"c, 70)})}
+            ini.EscribeIni("Conexión", par(0), cripto.Encripta(par(1)), stIni)
+        Next
+        ' Two "cannot create" messages, then the dialog, with no splash left on screen
+        Dim splashes As Integer = -1
+        Responder(Sub(f)
+                      If TypeOf f Is frmDatosDeConexion Then
+                          splashes = Application.OpenForms.OfType(Of frmSplash).Count(Function(s) s.Visible)
+                          f.Pulsar("btnFin")
+                      Else
+                          f.Close()
+                      End If
+                  End Sub, 3)
+        Assert.False(New Conexion().Conectar(New BasesDD, stIni))
+        Assert.Equal(0, splashes)
     End Sub
 
     <Fact>

@@ -24,6 +24,8 @@ Public Class ConfiguracionTests
         deBdD.IniciaDato("ACTIVO", True, "L", "Lógico", cnn)
         deBdD.IniciaDato("FONDO", "255,0,0", "R", "Color", cnn)
         deBdD.IniciaDato("LETRAS", "Navy", "R", "Color por nombre", cnn)
+        deBdD.IniciaDato("BORDE", "0,0,255", "r", "Tipo en minúscula", cnn)
+        deBdD.IniciaDato("SERIE", "A", "S", "Serie", cnn)
 
         Assert.Equal("Tienda", deBdD.LeeDato("NOMBRE", cnn))
         Assert.Equal("Nombre comercial", deBdD.LeeDato("NOMBRE", cnn, , True))
@@ -33,6 +35,8 @@ Public Class ConfiguracionTests
         Assert.Equal(True, deBdD.LeeDato("ACTIVO", cnn))
         Assert.Equal(Color.FromArgb(255, 0, 0), deBdD.LeeDato("FONDO", cnn))
         Assert.Equal(Color.Navy, deBdD.LeeDato("LETRAS", cnn))
+        Assert.Equal(Color.FromArgb(0, 0, 255), deBdD.LeeDato("BORDE", cnn))
+        Assert.Equal("A", deBdD.LeeDato("SERIE", cnn))
         Assert.Equal(False, deBdD.LeeDato("NO_EXISTE", cnn))
 
         deBdD.GrabaDato("NOMBRE", "Sucursal", cnn)
@@ -40,12 +44,14 @@ Public Class ConfiguracionTests
         deBdD.GrabaDato("ACTIVO", False, cnn)
         deBdD.GrabaDato("CIERRE", #1/15/2027#, cnn)
         deBdD.GrabaDato("FONDO", "0,128,0", cnn)
+        deBdD.GrabaDato("SERIE", "B", cnn)
         Assert.Null(deBdD.GrabaDato("NO_EXISTE", "x", cnn))
         Assert.Equal("Sucursal", deBdD.LeeDato("NOMBRE", cnn))
         Assert.Equal(8.0, deBdD.LeeDato("IVA", cnn))
         Assert.Equal(False, deBdD.LeeDato("ACTIVO", cnn))
         Assert.Equal(#1/15/2027#, deBdD.LeeDato("CIERRE", cnn))
         Assert.Equal(Color.FromArgb(0, 128, 0), deBdD.LeeDato("FONDO", cnn))
+        Assert.Equal("B", deBdD.LeeDato("SERIE", cnn))
     End Sub
 
     Private Function ArbolCargado(ByVal stModulos As String) As TreeView

@@ -1,8 +1,7 @@
 Public Class DashBoardTests
-    ''' <summary>The program's side: the procedures the buttons name. Like the main form a program
-    ''' passes, it has a Name, which the error message quotes.</summary>
+    ''' <summary>The program's side: the procedures the buttons name; the error message quotes its
+    ''' type.</summary>
     Public Class Procedimientos
-        Public Property Name As String = "frmPrincipal"
         Public Llamadas As New List(Of String)
         Public Sub Abrir(ByVal stBoton As String)
             Llamadas.Add(stBoton)
@@ -72,10 +71,11 @@ Public Class DashBoardTests
             db.CrearBoton(True, "Mal", "btnMal", True, , "NoExiste")
             Dim vistas = Responder(Sub(v) v.Close())
             Boton("btnMal").PerformClick()
-            Assert.Contains("NoExiste", vistas(0).Textos())
+            Assert.Contains("«NoExiste()», con el objeto «Procedimientos»", vistas(0).Textos())
 
             db.BorrarBotones()
             Assert.Empty(menu.Controls.OfType(Of Button))
+            Assert.True(ventas.IsDisposed AndAlso compras.IsDisposed)
             db.CrearBoton(True, "Inicio", "btnInicio")
             Assert.Equal(65, Boton("btnInicio").Top)
         End Using

@@ -43,6 +43,16 @@ Public Class DeINIsTests
             Assert.True(String.IsNullOrEmpty(ini.LeeIni("Datos", "NoHay", stArchivo)))
             Assert.True(String.IsNullOrEmpty(ini.LeeIni("Otra", "Clave", stArchivo)))
             Assert.True(String.IsNullOrEmpty(ini.LeeIni("Datos", "Clave", Path.Combine(stCarpeta, "falta.ini"))))
+
+            ' A bare name is the program's file, wherever the current folder is
+            Dim stPrevia As String = Environment.CurrentDirectory
+            Environment.CurrentDirectory = stCarpeta
+            Dim stSuelto As String = "pelme_suelto"
+            ini.EscribeIni("Datos", "Clave", "suelto", stSuelto)
+            Environment.CurrentDirectory = stPrevia
+            Assert.Equal(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pelme_suelto.ini"), stSuelto)
+            Assert.Equal("suelto", ini.LeeIni("Datos", "Clave", stSuelto))
+            File.Delete(stSuelto)
         Finally
             Directory.Delete(stCarpeta, True)
         End Try
@@ -69,10 +79,11 @@ Public Class DeINIsTests
         Dim stCarpeta As String = CarpetaNueva()
         Try
             Dim stIni As String = Path.Combine(stCarpeta, "existe.ini")
-            File.WriteAllText(stIni, "[Uno]" & vbCrLf & "Alfa=1" & vbCrLf & "[Dos]" & vbCrLf & "Beta=2" & vbCrLf)
+            File.WriteAllText(stIni, "[Uno]" & vbCrLf & "Alfa=1" & vbCrLf & "[Dos]" & vbCrLf & "Beta=2" & vbCrLf & "  Delta = 4" & vbCrLf)
             Dim ini As New DeINIs
             Assert.True(ini.ExisteSeccionOllave(stIni, "[uno]"))
             Assert.True(ini.ExisteSeccionOllave(stIni, "Dos", "beta"))
+            Assert.True(ini.ExisteSeccionOllave(stIni, "Dos", "Delta"))
             Assert.False(ini.ExisteSeccionOllave(stIni, "Uno", "Beta"))
             Assert.False(ini.ExisteSeccionOllave(stIni, "Dos", "Gama"))
             Assert.False(ini.ExisteSeccionOllave(stIni, "Tres"))

@@ -22,6 +22,28 @@ Public Class EdicionTextoTests
     End Sub
 
     <Fact>
+    Public Sub LosColoresDadosSeAplicanAlMarco()
+        Dim colores As New List(Of Integer)
+        Dim edicion As New EdicionTexto
+        For Each blConColores In {False, True}
+            If blConColores Then
+                edicion.FondoTitulo = Color.Navy
+                edicion.LetrasTitulo = Color.White
+                edicion.FondoVentana = Color.Beige
+            End If
+            Responder(Sub(f)
+                          Dim titulo As Control = f.Controls("lbTitulo")
+                          colores.AddRange({titulo.BackColor.ToArgb(), titulo.ForeColor.ToArgb(), f.BackColor.ToArgb()})
+                          f.Pulsar("btnCancelar")
+                      End Sub)
+            edicion.EditarTexto()
+        Next
+        ' Without a title colour the frame's dark grey stays
+        Assert.Equal(Color.DarkGray.ToArgb(), colores(0))
+        Assert.Equal({Color.Navy.ToArgb(), Color.White.ToArgb(), Color.Beige.ToArgb()}, colores.Skip(3))
+    End Sub
+
+    <Fact>
     Public Sub ElArchivoSeGrabaSoloAlAceptar()
         Dim stCarpeta As String = CarpetaNueva()
         Try

@@ -139,7 +139,7 @@ Public Class FormulariosTests
     Public Sub BordeFormularioMDIocupaElAreaDeTrabajo()
         Dim area As Rectangle = SystemInformation.WorkingArea
         Using f As New Form With {.IsMdiContainer = True, .Width = 500, .Height = 400, .Left = 50, .Top = 60}
-            Dim cerrar As New Button With {.Width = 29, .Height = 23, .Visible = False}
+            Dim cerrar As New Button With {.Width = 75, .Height = 23, .Visible = False}
             Dim minimizar As New Button With {.Width = 29, .Height = 23, .Visible = False}
             f.Controls.AddRange({cerrar, minimizar})
             Call New deFormularios().BordeFormularioMDI(f, cerrar, minimizar)

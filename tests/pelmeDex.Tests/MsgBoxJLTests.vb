@@ -1,7 +1,11 @@
 Public Class MsgBoxJLTests
     <Fact>
     Public Sub ElBotonPulsadoSeDevuelveConSuNumero()
-        Dim vistas = Responder(Sub(f) f.Pulsar("Cancelar"))
+        Dim stEnfocado As String = Nothing
+        Dim vistas = Responder(Sub(f)
+                                   stEnfocado = If(f.ActiveControl Is Nothing, "", f.ActiveControl.Text)
+                                   f.Pulsar("Cancelar")
+                               End Sub)
         Dim m As New MsgBoxJL
         m.Titulo = "Documento"
         m.Mensaje = "¿Guardar los cambios?"
@@ -9,7 +13,9 @@ Public Class MsgBoxJLTests
         m.AgregarBoton("Sí")
         m.AgregarBoton("Cancelar")
         m.AgregarBoton("No")
+        m.BotonConFoco = 3
         Assert.Equal("Cancelar", m.Mostrar())
+        Assert.Equal("No", stEnfocado)
         Assert.Equal(2, m.NumeroBoton)
         Assert.Contains("Documento", vistas(0).Textos())
         Assert.Contains("¿Guardar los cambios?", vistas(0).Textos())
@@ -42,6 +48,12 @@ Public Class MsgBoxJLTests
         Assert.Equal("Omitir", m.Mostrar())
         Assert.Equal(2, m.NumeroBoton)
         Assert.True(blSigueAbierto)
+        Assert.InRange(reloj.ElapsedMilliseconds, 1500, 6000)
+        ' Shown again, it counts one second per tick as well
+        m.Segundos = 1
+        Responder(Sub(f) f.Close())
+        reloj.Restart()
+        Assert.Equal("Omitir", m.Mostrar())
         Assert.InRange(reloj.ElapsedMilliseconds, 1500, 6000)
     End Sub
 End Class
