@@ -567,6 +567,8 @@ Public Class BasesDD
         Dim objContenido As Object = Nothing
         Dim blContenido As Boolean = False
 
+        ' The type is compared in upper case, as GrabaDato reads it back
+        stTipo = UCase(stTipo)
         miComando = New System.Data.Odbc.OdbcCommand
 
         miComando.Connection = BdD
@@ -578,7 +580,7 @@ Public Class BasesDD
         If Not MiClone.Read() Then
             strConsu = "INSERT INTO " & stTabla & " (Dato, Contenido, Tipo, Comentario) VALUES(?,"
 
-            If stTipo.ToUpper = "C" Or stTipo.ToUpper = "B" Or stTipo.ToUpper = "R" Or stTipo.ToUpper = "S" Or stTipo.ToUpper = "T" Then
+            If stTipo.ToUpper = "C" Or stTipo = "B" Or stTipo = "R" Or stTipo = "S" Or stTipo = "T" Then
                 strConsu = strConsu & "?"
                 objContenido = CStr(vValor)
                 blContenido = True
@@ -588,7 +590,7 @@ Public Class BasesDD
                 objContenido = vValor
                 blContenido = True
 
-            ElseIf stTipo.ToUpper = "F" Or stTipo.ToUpper = "D" Then
+            ElseIf stTipo.ToUpper = "F" Or stTipo = "D" Then
                 If IsDate(vValor) Then
                     strConsu = strConsu & "'" & Format(vValor, "yyyy-MM-dd") & "'"
                 Else
