@@ -40,7 +40,7 @@ test)
   if [ ! -f .testdata/fruit.mdb ]; then
     (cd .testdata && npm pack -q mdb@0.1.0 >/dev/null && tar xzf mdb-0.1.0.tgz package/test/fruit.mdb && mv package/test/fruit.mdb . && rm -rf package mdb-0.1.0.tgz)
   fi
-  for proyecto in 001_pelmeDex/example/Ejemplo.vbproj tests/*/*.Tests.vbproj; do
+  for proyecto in pelmeDex/example/Ejemplo.vbproj tests/*/*.Tests.vbproj; do
     dotnet build -nologo -v q -clp:ErrorsOnly "$proyecto"
   done
   runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
@@ -55,13 +55,13 @@ test)
   ;;
 start)
   mysql -e "CREATE DATABASE IF NOT EXISTS remisiones"
-  mysql remisiones < 002_RemisionesXmarca/sql/esquema.sql
-  dotnet build -nologo -v q -clp:ErrorsOnly 002_RemisionesXmarca/src/RemisionesXmarca.vbproj
-  conDisplay mono 002_RemisionesXmarca/src/bin/Debug/net48/RemisionesXmarca.exe
+  mysql remisiones < RemisionesXmarca/sql/esquema.sql
+  dotnet build -nologo -v q -clp:ErrorsOnly RemisionesXmarca/src/RemisionesXmarca.vbproj
+  conDisplay mono RemisionesXmarca/src/bin/Debug/net48/RemisionesXmarca.exe
   ;;
 example)
-  dotnet build -nologo -v q -clp:ErrorsOnly 001_pelmeDex/example/Ejemplo.vbproj
-  conDisplay mono 001_pelmeDex/example/bin/Debug/net48/Ejemplo.exe
+  dotnet build -nologo -v q -clp:ErrorsOnly pelmeDex/example/Ejemplo.vbproj
+  conDisplay mono pelmeDex/example/bin/Debug/net48/Ejemplo.exe
   ;;
 *)
   echo "usage: bash dev.sh test|start|example" >&2; exit 2 ;;

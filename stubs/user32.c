@@ -1,6 +1,6 @@
 /*
  * Stand-in for Windows user32: ReleaseCapture and SendMessage, as declared by
- * pelmeDex (deFormularios.vb, Yformularios.vb) to let the user drag or resize
+ * pelmeDex (deFormularios.vb, yFormularios.vb) to let the user drag or resize
  * borderless forms. A plain stand-in: both only return, and nothing asks a
  * window manager to move or size the window, so dragging a frame's title or
  * edge moves and sizes nothing here (on Windows these calls do it). Mono maps

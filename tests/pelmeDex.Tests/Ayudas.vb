@@ -43,11 +43,11 @@ Public Module Ayudas
     End Sub
 
     ''' <summary>
-    ''' Loads the tables of the program's schema (002_RemisionesXmarca/sql/esquema.sql); the ODBC
+    ''' Loads the tables of the program's schema (RemisionesXmarca/sql/esquema.sql); the ODBC
     ''' driver sets the character set itself and refuses SET NAMES.
     ''' </summary>
     Public Sub CargarEsquema(ByVal cnn As OdbcConnection)
-        Dim lineas = File.ReadAllLines(Path.Combine(RaizDelRepositorio(), "002_RemisionesXmarca", "sql", "esquema.sql"))
+        Dim lineas = File.ReadAllLines(Path.Combine(RaizDelRepositorio(), "RemisionesXmarca", "sql", "esquema.sql"))
         EjecutarGuion(cnn, String.Join(vbLf, lineas.Where(Function(l) Not l.TrimStart.StartsWith("--") AndAlso Not l.StartsWith("SET NAMES"))))
     End Sub
 
@@ -62,7 +62,7 @@ Public Module Ayudas
     ''' </summary>
     Public Function RaizDelRepositorio() As String
         Dim stCarpeta As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(stCarpeta, "001_pelmeDex"))
+        Do Until Directory.Exists(Path.Combine(stCarpeta, "pelmeDex"))
             stCarpeta = Path.GetDirectoryName(stCarpeta.TrimEnd("/"c))
         Loop
         Return stCarpeta
