@@ -1,6 +1,6 @@
 Public Class ConexionTests
     ''' <summary>
-    ''' P1: with no INI the program asks for the connection; Probar tries it (making the database),
+    ''' With no INI the program asks for the connection; Probar tries it (making the database),
     ''' Grabar keeps it encrypted in the INI, a failed start (splash shown) asks again, and
     ''' Finalizar ends the program. With the INI right, Conectar makes a missing database itself.
     ''' </summary>

@@ -1,6 +1,6 @@
 Public Class EntradaTests
     ''' <summary>
-    ''' P2: on an empty usuarios the program makes SUPERVISOR/SUPERVISOR; a wrong password is
+    ''' On an empty usuarios the program makes SUPERVISOR/SUPERVISOR; a wrong password is
     ''' refused with the dialog still open, the right one enters and is stamped in
     ''' usuariosconectados, closing stamps the exit, and Cancel ends the program.
     ''' </summary>

@@ -9,7 +9,7 @@ Public Class RemisionesTests
     End Function
 
     ''' <summary>
-    ''' P3: series and folio typed with Enter fill the header and the detail of the note.
+    ''' Series and folio typed with Enter fill the header and the detail of the note.
     ''' </summary>
     <Fact>
     Public Sub LaRemisionBuscadaLlenaElEncabezadoYelDetalle()
@@ -31,7 +31,7 @@ Public Class RemisionesTests
     End Sub
 
     ''' <summary>
-    ''' P3: a note cancelled, invoiced, with a product not in the catalog, of one brand only or
+    ''' A note cancelled, invoiced, with a product not in the catalog, of one brand only or
     ''' missing gives its one message and cannot be previewed.
     ''' </summary>
     <Fact>
@@ -63,7 +63,7 @@ Public Class RemisionesTests
     End Sub
 
     ''' <summary>
-    ''' P4: the preview splits the lines by brand; the invoiced ones net of IEPS and IVA
+    ''' The preview splits the lines by brand; the invoiced ones net of IEPS and IVA
     ''' (125.28 / 1.08 / 1.16 = 100), with IEPS on the net amount and IVA on net plus IEPS, so
     ''' the invoice part adds up to what its lines cost in the note.
     ''' </summary>
@@ -90,7 +90,7 @@ Public Class RemisionesTests
     End Sub
 
     ''' <summary>
-    ''' P5: a product taken out of the catalog after the preview: its lines are still copied,
+    ''' A product taken out of the catalog after the preview: its lines are still copied,
     ''' with no stock movement for it.
     ''' </summary>
     <Fact>
@@ -114,7 +114,7 @@ Public Class RemisionesTests
     End Sub
 
     ''' <summary>
-    ''' P5: "No" changes nothing; "Sí" cancels A100, returns and takes the stock again, makes the
+    ''' "No" changes nothing; "Sí" cancels A100, returns and takes the stock again, makes the
     ''' invoice and ticket notes with the next free folios (A101 is reserved in defolios), and
     ''' charges and pays each note in edoctacli, folios after the highest used and balances chained
     ''' from the last earlier movement through the later one into saldoscli.
