@@ -98,31 +98,31 @@ Public Class AuxiliarUsuarios
 
     Default Public ReadOnly Property EscribeMasDatos(ByVal ValorParaElCampo As String) As String
         Get
-            Return RitornoEscribe(ValorParaElCampo, mvCodecUsuario)
+            Return RetornoEscribe(ValorParaElCampo, mvCodecUsuario)
         End Get
     End Property
 
     Public ReadOnly Property EscribeModulos(ByVal ValorParaElCampo As String) As String
         Get
-            Return RitornoEscribe(ValorParaElCampo, mvCodecModulos)
+            Return RetornoEscribe(ValorParaElCampo, mvCodecModulos)
         End Get
     End Property
 
     Public ReadOnly Property EscribeNombre(ByVal ValorParaElCampo As String) As String
         Get
-            Return RitornoEscribe(ValorParaElCampo, mvCodecNombre)
+            Return RetornoEscribe(ValorParaElCampo, mvCodecNombre)
         End Get
     End Property
 
     Public ReadOnly Property EscribePassword(ByVal ValorParaElCampo As String) As String
         Get
-            Return RitornoEscribe(ValorParaElCampo, mvCodecPassword)
+            Return RetornoEscribe(ValorParaElCampo, mvCodecPassword)
         End Get
     End Property
 
     Public ReadOnly Property EscribeUsuario(ByVal ValorParaElCampo As String) As String
         Get
-            Return RitornoEscribe(ValorParaElCampo, mvCodecUsuario)
+            Return RetornoEscribe(ValorParaElCampo, mvCodecUsuario)
         End Get
     End Property
 
@@ -132,11 +132,11 @@ Public Class AuxiliarUsuarios
         Return Replace(Replace(Texto, "\", "\\"), "'", "''")
     End Function
 
-    Private Function RitornoEscribe(ByVal Valor As String, ByVal ElCodec As String) As String
+    Private Function RetornoEscribe(ByVal Valor As String, ByVal ElCodec As String) As String
         Return "ENCODE('" & Comillas(Valor) & "','" & Comillas(ElCodec) & "')"
     End Function
 
-    Private Function RitornoLee(ByVal Campo As String, ByVal ElCodec As String, ByVal blComoAS As Boolean) As String
+    Private Function RetornoLee(ByVal Campo As String, ByVal ElCodec As String, ByVal blComoAS As Boolean) As String
         Dim salida As String
 
         salida = "DECODE(" & Campo & ",'" & Comillas(ElCodec) & "')"
@@ -147,31 +147,31 @@ Public Class AuxiliarUsuarios
     End Function
     Public ReadOnly Property LeeMasDatos() As String
         Get
-            Return RitornoLee("MasDatos", mvCodecUsuario, True)
+            Return RetornoLee("MasDatos", mvCodecUsuario, True)
         End Get
     End Property
 
     Public ReadOnly Property LeeModulos() As String
         Get
-            Return RitornoLee("Modulos", mvCodecModulos, True)
+            Return RetornoLee("Modulos", mvCodecModulos, True)
         End Get
     End Property
 
     Public ReadOnly Property LeeNombre() As String
         Get
-            Return RitornoLee("Nombre", mvCodecNombre, True)
+            Return RetornoLee("Nombre", mvCodecNombre, True)
         End Get
     End Property
 
     Public ReadOnly Property LeePassword() As String
         Get
-            Return RitornoLee("Codigo", mvCodecPassword, True)
+            Return RetornoLee("Codigo", mvCodecPassword, True)
         End Get
     End Property
 
     Public ReadOnly Property LeeUsuario() As String
         Get
-            Return RitornoLee("Usuario", mvCodecUsuario, True)
+            Return RetornoLee("Usuario", mvCodecUsuario, True)
         End Get
     End Property
 #End Region
@@ -366,23 +366,23 @@ Public Class AuxiliarUsuarios
     End Function
 
     Public Function CampoMasDatos() As String
-        Return RitornoLee("MasDatos", mvCodecUsuario, False)
+        Return RetornoLee("MasDatos", mvCodecUsuario, False)
     End Function
 
     Public Function CampoModulos() As String
-        Return RitornoLee("Modulos", mvCodecModulos, False)
+        Return RetornoLee("Modulos", mvCodecModulos, False)
     End Function
 
     Public Function CampoNombre() As String
-        Return RitornoLee("Nombre", mvCodecNombre, False)
+        Return RetornoLee("Nombre", mvCodecNombre, False)
     End Function
 
     Public Function CampoPassword() As String
-        Return RitornoLee("Codigo", mvCodecPassword, False)
+        Return RetornoLee("Codigo", mvCodecPassword, False)
     End Function
 
     Public Function CampoUsuario() As String
-        Return RitornoLee("Usuario", mvCodecUsuario, False)
+        Return RetornoLee("Usuario", mvCodecUsuario, False)
     End Function
 
     Public Function CrearAccesoElectronico(ByVal Archivo As String, ByVal Unidad As String, ByVal Usuario As String,
@@ -433,29 +433,29 @@ Public Class AuxiliarUsuarios
 
     Public Sub SiCreaUsuarioDefault(ByVal deBdD As BasesDD, Optional ByVal shNumeroModulos As Short = 500)
 
-        Dim Cereza As New OdbcConnection
-        Dim Autos As AuxiliarUsuarios
+        Dim cnnUsuarios As New OdbcConnection
+        Dim deAux As AuxiliarUsuarios
         With deBdD
-            If .AbrirBdD(Cereza, deBdD) Then
-                If .LastRec(Cereza, "usuarios") = 0 Then
-                    Autos = New AuxiliarUsuarios
+            If .AbrirBdD(cnnUsuarios, deBdD) Then
+                If .LastRec(cnnUsuarios, "usuarios") = 0 Then
+                    deAux = New AuxiliarUsuarios
                     With deBdD
-                        .AgregaCampo("Usuario", Autos.EscribeUsuario("SUPERVISOR"), Nothing)
-                        .AgregaCampo("Nombre", Autos.EscribeNombre("ADMINISTRADOR DEL SISTEMA"), Nothing)
-                        .AgregaCampo("Codigo", Autos.EscribePassword("SUPERVISOR"), Nothing)
+                        .AgregaCampo("Usuario", deAux.EscribeUsuario("SUPERVISOR"), Nothing)
+                        .AgregaCampo("Nombre", deAux.EscribeNombre("ADMINISTRADOR DEL SISTEMA"), Nothing)
+                        .AgregaCampo("Codigo", deAux.EscribePassword("SUPERVISOR"), Nothing)
 
                         Dim stCeros As String = New String("S", shNumeroModulos)
 
-                        .AgregaCampo("Modulos", Autos.EscribeModulos(stCeros), Nothing)
-                        .AgregaCampo("MasDatos", Autos.EscribeUsuario(vbNullString), Nothing)
+                        .AgregaCampo("Modulos", deAux.EscribeModulos(stCeros), Nothing)
+                        .AgregaCampo("MasDatos", deAux.EscribeUsuario(vbNullString), Nothing)
 
-                        .AgregarRegistro(Cereza, "usuarios")
+                        .AgregarRegistro(cnnUsuarios, "usuarios")
                     End With
-                    Autos = Nothing
+                    deAux = Nothing
                 End If
             End If
 
-            .CerrarBdD(Cereza)
+            .CerrarBdD(cnnUsuarios)
         End With
 
 
