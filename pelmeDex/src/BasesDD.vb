@@ -38,7 +38,7 @@ Public Class BasesDD
                               IIf(stBdD = Nothing, Nothing, "DATABASE=" & stBdD & ";") & _
                               "UID=" & deConex.cUsuario & ";" & _
                               "PWD=" & deConex.cPassword & ";" & _
-                              "OPTION=" & CInt(18475)
+                              "OPTION=18475"
         mvSentenciaSQL = BD.ConnectionString
 
         If HayArchivo_(mvArchivoBandera) Then MsgBox("Cadena de conexión" & vbCrLf & BD.ConnectionString)
@@ -116,7 +116,7 @@ Public Class BasesDD
 
         Dim intPos As Short
 
-        If InStr(LCase(stConsulta), "SELECT ".ToLower) = 0 Then
+        If InStr(LCase(stConsulta), "select ") = 0 Then
             intPos = InStr(stConsulta, Space(1))
             If intPos = 0 Then
                 stConsulta = LCase(stConsulta)
@@ -134,13 +134,13 @@ Public Class BasesDD
 
         End If
 
-        If blEnDataRow Then If InStr(LCase(stSQL), " LIMIT".ToLower) = 0 Then stSQL = stSQL & " LIMIT 1"
+        If blEnDataRow Then If InStr(LCase(stSQL), " limit") = 0 Then stSQL = stSQL & " LIMIT 1"
 
         ' La tabla conectada a la base de
         ' datos es la segunda cadena dentro
         ' de la cadena SQL, después de la
         ' palabra FROM
-        intPos = InStr(LCase(stSQL), "FROM ".ToLower)
+        intPos = InStr(LCase(stSQL), "from ")
 
         Dim stTabla_ As String
 
@@ -182,7 +182,7 @@ Public Class BasesDD
         Dim intPos As Short
         Dim stSQL As String
 
-        If InStr(LCase(stConsulta), "SELECT ".ToLower) = 0 Then
+        If InStr(LCase(stConsulta), "select ") = 0 Then
             intPos = InStr(stConsulta, Space(1))
             If intPos = 0 Then
                 stConsulta = LCase(stConsulta)
@@ -225,7 +225,7 @@ Public Class BasesDD
 
     Public Function AbrirDataRow(ByVal cnn As Object, ByRef dtRow As DataRow, ByVal stConsulta As String, _
                                  Optional ByVal stCampos As String = "*") As Boolean
-        Dim dtAdapter As Object = New Object
+        Dim dtAdapter As Object = Nothing
         Dim dtSet As New DataSet
 
         mvSentenciaSQL = stConsulta
@@ -277,8 +277,6 @@ Public Class BasesDD
         If InStr(1, Condicion, "WHERE", CompareMethod.Text) = 0 Then Condicion = " WHERE " & Condicion
         Try
             miTabla = New DataSet
-            miAdaptador = New Object
-            miComando = New Object
             miAdaptador = New System.Data.Odbc.OdbcDataAdapter
 
             AbrirTabla(miAdaptador, miTabla, cnn, stTabla & Condicion)
@@ -320,12 +318,11 @@ Public Class BasesDD
 
     Public Sub ActualizarRegistro(ByRef cnn As Object, ByVal stTabla As String, _
                                   Optional ByVal stCondicion As String = Nothing)
-        Dim miComando As Object = New Object
+        Dim miComando As Object = New System.Data.Odbc.OdbcCommand
         Dim stSQL As String
         Dim miCampo As Campos = Nothing
         Dim intContador As Short = 1
 
-        miComando = New System.Data.Odbc.OdbcCommand
         miComando.Connection = cnn
 
         stSQL = "UPDATE " & stTabla & " SET "
@@ -376,12 +373,11 @@ Public Class BasesDD
     Public Function AgregarRegistro(ByRef cnn As Object, ByVal stTabla As String) As Boolean
         AgregarRegistro = True
 
-        Dim miComando As Object = New Object
+        Dim miComando As Object = New System.Data.Odbc.OdbcCommand
         Dim stSQL As String, stCampos As String = Nothing, stValores As String = Nothing
         Dim miCampo As Campos = Nothing
         Dim intContador As Short = 1
 
-        miComando = New System.Data.Odbc.OdbcCommand
         miComando.Connection = cnn
 
         stSQL = "INSERT INTO " & stTabla
@@ -473,7 +469,7 @@ Public Class BasesDD
 
     Public Function EjecutarConsulta(ByRef drRegis As Object, ByRef cnn As Object, _
                                      ByVal stConsulta As String) As Boolean
-        Dim dtComando As Object = New Object
+        Dim dtComando As Object
 
         mvSentenciaSQL = stConsulta
 
@@ -488,13 +484,10 @@ Public Class BasesDD
     Private Function EjecutarSQL_(ByVal deBdD As BasesDD, ByVal stSQL As String, Optional ByVal blEnBaseDeDatos As Boolean = True) As Boolean
         EjecutarSQL_ = False
 
-        Dim miComando As Object = New Object
-        Dim miConexion As Object = New Object
+        Dim miComando As Object = New System.Data.Odbc.OdbcCommand
+        Dim miConexion As Object = New System.Data.Odbc.OdbcConnection
 
         mvSentenciaSQL = stSQL
-
-        miComando = New System.Data.Odbc.OdbcCommand
-        miConexion = New System.Data.Odbc.OdbcConnection
 
         If blEnBaseDeDatos Then
             EjecutarSQL_ = deBdD.AbrirBdD(miConexion, deBdD, deBdD.cMiBase, False)
@@ -505,8 +498,6 @@ Public Class BasesDD
         If HayArchivo_(mvArchivoBandera) Then MsgBox("Resultado " & EjecutarSQL_ & " de" & vbCrLf & stSQL)
 
         If EjecutarSQL_ Then
-            EjecutarSQL_ = True
-
             miComando.Connection = miConexion
             miComando.CommandText = stSQL
 
@@ -530,10 +521,9 @@ Public Class BasesDD
         Dim writeFile As FileStream = Nothing
         Try
 
-            Dim readFile As Long = MyData.Length()
             writeFile = New FileStream(stArchivo, FileMode.Create, _
                                             FileAccess.Write)
-            writeFile.Write(MyData, 0, CInt(readFile))
+            writeFile.Write(MyData, 0, MyData.Length)
             writeFile.Close()
 
             writeFile = Nothing
@@ -547,9 +537,7 @@ Public Class BasesDD
 
     Public Function FuncionSQL(ByRef cnn As Object, ByVal stConsulta As String, _
                                ByVal stFuncionYcampos As String) As Object
-        Dim miComando As Object = New Object
-
-        miComando = New System.Data.Odbc.OdbcCommand
+        Dim miComando As Object
 
         miComando = New System.Data.Odbc.OdbcCommand("SELECT " & _
                 stFuncionYcampos & " FROM " & stConsulta, cnn)
@@ -560,7 +548,7 @@ Public Class BasesDD
     Public Sub IniciaDato(ByVal sDato As String, ByVal vValor As Object, _
                           ByVal stTipo As String, ByVal stComentario As String, _
                           ByRef BdD As Object, Optional ByVal stTabla As String = "configuracion")
-        Dim MiClone As Object = New Object
+        Dim miLector As Object
 
         Dim miComando As Object
         Dim strConsu As String = Nothing
@@ -575,35 +563,35 @@ Public Class BasesDD
         miComando.CommandText = "SELECT * FROM " & stTabla & " WHERE Dato=?"
         miComando.Parameters.AddWithValue("@Dato", sDato)
 
-        MiClone = miComando.ExecuteReader()
+        miLector = miComando.ExecuteReader()
 
-        If Not MiClone.Read() Then
+        If Not miLector.Read() Then
             strConsu = "INSERT INTO " & stTabla & " (Dato, Contenido, Tipo, Comentario) VALUES(?,"
 
-            If stTipo.ToUpper = "C" Or stTipo = "B" Or stTipo = "R" Or stTipo = "S" Or stTipo = "T" Then
+            If stTipo = "C" Or stTipo = "B" Or stTipo = "R" Or stTipo = "S" Or stTipo = "T" Then
                 strConsu = strConsu & "?"
                 objContenido = CStr(vValor)
                 blContenido = True
 
-            ElseIf stTipo.ToUpper = "N" Then
+            ElseIf stTipo = "N" Then
                 strConsu = strConsu & "?"
                 objContenido = vValor
                 blContenido = True
 
-            ElseIf stTipo.ToUpper = "F" Or stTipo = "D" Then
+            ElseIf stTipo = "F" Or stTipo = "D" Then
                 If IsDate(vValor) Then
                     strConsu = strConsu & "'" & Format(vValor, "yyyy-MM-dd") & "'"
                 Else
                     strConsu = strConsu & "'0000-00-00'"
                 End If
 
-            ElseIf stTipo.ToUpper = "L" Then
+            ElseIf stTipo = "L" Then
                 strConsu = strConsu & IIf(vValor, "1", "0")
             End If
 
             strConsu = strConsu & ",?,?)"
 
-            MiClone.Close()
+            miLector.Close()
 
             mvSentenciaSQL = strConsu
 
@@ -611,19 +599,19 @@ Public Class BasesDD
             miComando.Parameters.Clear()
             miComando.Parameters.AddWithValue("@Dato", sDato.ToUpper)
             If blContenido Then miComando.Parameters.AddWithValue("@Contenido", objContenido)
-            miComando.Parameters.AddWithValue("@Tipo", stTipo.ToUpper)
+            miComando.Parameters.AddWithValue("@Tipo", stTipo)
             miComando.Parameters.AddWithValue("@Comentario", stComentario)
 
             miComando.ExecuteNonQuery()
         Else
-            MiClone.Close()
+            miLector.Close()
         End If
         miComando = Nothing
     End Sub
 
     Public Function GrabaDato(ByVal sDato As String, ByVal vValor As Object, _
                               ByRef BdD As Object, Optional ByVal stTabla As String = "configuracion") As String
-        Dim MiClone As Object = New Object
+        Dim miLector As Object
 
         Dim miComando As Object
         Dim strConsu As String = Nothing
@@ -635,12 +623,12 @@ Public Class BasesDD
         miComando.CommandText = "SELECT * FROM " & stTabla & " WHERE Dato=?"
         miComando.Parameters.AddWithValue("@Dato", sDato)
 
-        MiClone = miComando.ExecuteReader
+        miLector = miComando.ExecuteReader
 
-        If MiClone.Read Then
+        If miLector.Read Then
             strConsu = "UPDATE " & stTabla & " SET Contenido="
 
-            stTipo = UCase(MiClone.Item("Tipo").ToString)
+            stTipo = UCase(miLector.Item("Tipo").ToString)
 
             miComando.Parameters.Clear()
 
@@ -669,13 +657,13 @@ Public Class BasesDD
 
             mvSentenciaSQL = strConsu
 
-            MiClone.Close()
+            miLector.Close()
 
             miComando.CommandText = strConsu
 
             miComando.ExecuteNonQuery()
         Else
-            MiClone.Close()
+            miLector.Close()
         End If
 
         miComando = Nothing
@@ -719,7 +707,7 @@ Public Class BasesDD
     End Function
 
     Public Function LastRec(ByRef cnn As Object, ByVal stConsulta As String) As Integer
-        Dim dtRegis As New Object
+        Dim dtRegis As Object = Nothing
 
         mvSentenciaSQL = "SELECT COUNT(*) FROM " & stConsulta
         If AbrirConsulta(dtRegis, cnn, mvSentenciaSQL) Then
@@ -730,18 +718,18 @@ Public Class BasesDD
 
     Public Function LastId(ByRef cnn As System.Data.Odbc.OdbcConnection, ByVal stTabla As String, _
                            Optional ByVal stCampo As String = "Id") As Long
-        Dim miComando As OdbcDataReader = Nothing
+        Dim miLector As OdbcDataReader = Nothing
         LastId = 0
         mvSentenciaSQL = "SELECT " & stCampo & " FROM " & stTabla & " WHERE " & stCampo & "=LAST_INSERT_ID()"
-        If AbrirConsulta(miComando, cnn, mvSentenciaSQL) Then LastId = miComando(0)
-        miComando.Close()
+        If AbrirConsulta(miLector, cnn, mvSentenciaSQL) Then LastId = miLector(0)
+        miLector.Close()
     End Function
 
     Public Function LeeDato(ByVal sDato As String, ByRef BdD As System.Data.Odbc.OdbcConnection, _
                             Optional ByVal stTablaSiNoEsConfig As String = "configuracion", _
                             Optional ByVal blLeerComentario As Boolean = False) As Object
         Dim stTipo As String
-        Dim MiClone As System.Data.Odbc.OdbcDataReader
+        Dim miLector As System.Data.Odbc.OdbcDataReader
         Dim miComando As System.Data.Odbc.OdbcCommand = New System.Data.Odbc.OdbcCommand
         Dim colorTemp As String
         Dim arColor() As String
@@ -751,28 +739,28 @@ Public Class BasesDD
         mvSentenciaSQL = "SELECT * FROM " & stTablaSiNoEsConfig & " WHERE Dato = ? LIMIT 1"
         miComando.CommandText = mvSentenciaSQL
         miComando.Parameters.AddWithValue("@Dato", sDato)
-        MiClone = miComando.ExecuteReader()
+        miLector = miComando.ExecuteReader()
 
-        If MiClone.Read Then
+        If miLector.Read Then
             If blLeerComentario Then
-                LeeDato = MiClone.Item("Comentario").ToString
+                LeeDato = miLector.Item("Comentario").ToString
             Else
-                stTipo = UCase(MiClone.Item("Tipo").ToString)
+                stTipo = UCase(miLector.Item("Tipo").ToString)
 
                 If stTipo = "C" Or stTipo = "S" Or stTipo = "T" Then
-                    LeeDato = MiClone.Item("Contenido").ToString
+                    LeeDato = miLector.Item("Contenido").ToString
                 ElseIf stTipo = "N" Then
-                    LeeDato = jlVal_(MiClone.Item("Contenido").ToString)
+                    LeeDato = jlVal_(miLector.Item("Contenido").ToString)
                 ElseIf stTipo = "F" Or stTipo = "D" Then
-                    If IsDate(MiClone.Item("Contenido").ToString & Nothing) Then
-                        LeeDato = DateValue(MiClone.Item("Contenido").ToString)
+                    If IsDate(miLector.Item("Contenido").ToString & Nothing) Then
+                        LeeDato = DateValue(miLector.Item("Contenido").ToString)
                     Else
                         LeeDato = Nothing
                     End If
                 ElseIf stTipo = "B" Or stTipo = "L" Then
-                    LeeDato = jlVal_(MiClone.Item("Contenido").ToString) <> 0
+                    LeeDato = jlVal_(miLector.Item("Contenido").ToString) <> 0
                 ElseIf stTipo = "R" Then
-                    colorTemp = MiClone.Item("Contenido").ToString
+                    colorTemp = miLector.Item("Contenido").ToString
                     If InStr(colorTemp, ",") = 0 Then
                         LeeDato = Color.FromName(colorTemp)
                     Else
@@ -785,14 +773,14 @@ Public Class BasesDD
             LeeDato = False
         End If
 
-        MiClone.Close()
+        miLector.Close()
         miComando = Nothing
     End Function
 
-    Public Sub MostrarBLOB(ByVal I() As Byte, ByVal pcbLogo As Object)
+    Public Sub MostrarBLOB(ByVal arImagen() As Byte, ByVal pcbLogo As Object)
         Try
             pcbLogo.Image = Nothing
-            Dim MyData As New System.IO.MemoryStream(I)
+            Dim MyData As New System.IO.MemoryStream(arImagen)
             pcbLogo.Image = System.Drawing.Image.FromStream(MyData)
         Catch ex As Exception
             MsgBox("No fue posible mostrar la imagen", _
