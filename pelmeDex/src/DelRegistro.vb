@@ -2,11 +2,11 @@ Option Explicit On
 
 
 ''' <summary>
-''' Reads and writes registry settings of an installed program found under stRutozky in
+''' Reads and writes registry settings of an installed program found under stRutaRaiz in
 ''' HKEY_LOCAL_MACHINE.
 ''' </summary>
 Public Class DelRegistro
-    Private stRutozky As String = "SOFTWARE\Dicom"
+    Private stRutaRaiz As String = "SOFTWARE\Dicom"
     Private p0wSubllave As String
 
     Public Property SubLlaveP0W() As String
@@ -14,8 +14,7 @@ Public Class DelRegistro
             p0wSubllave = Value
         End Set
         Get
-            Dim entrega As String = p0wSubllave
-            Return entrega
+            Return p0wSubllave
         End Get
     End Property
 
@@ -25,22 +24,22 @@ Public Class DelRegistro
     ''' </summary>
     Public Sub GrabarCadena(ByVal stRuta As String, ByVal stValorRegistro As String, ByVal stDato As String, Optional ByVal byDireccion As Direcs = Direcs.CURRENT_USER)
 
-        Dim Regristro As Microsoft.Win32.RegistryKey = Nothing
+        Dim rkRegistro As Microsoft.Win32.RegistryKey = Nothing
 
         If byDireccion = Direcs.CLASSES_ROOT Then
-            Regristro = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(stRuta)
+            rkRegistro = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey(stRuta)
         ElseIf byDireccion = Direcs.CURRENT_USER Then
-            Regristro = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(stRuta)
+            rkRegistro = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(stRuta)
         ElseIf byDireccion = Direcs.LOCAL_MACHINE Then
-            Regristro = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(stRuta)
+            rkRegistro = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(stRuta)
         ElseIf byDireccion = Direcs.USERS Then
-            Regristro = Microsoft.Win32.Registry.Users.CreateSubKey(stRuta)
+            rkRegistro = Microsoft.Win32.Registry.Users.CreateSubKey(stRuta)
         Else
-            Regristro = Microsoft.Win32.Registry.CurrentConfig.CreateSubKey(stRuta)
+            rkRegistro = Microsoft.Win32.Registry.CurrentConfig.CreateSubKey(stRuta)
         End If
 
-        Regristro.SetValue(stValorRegistro, stDato)
-        Regristro.Close()
+        rkRegistro.SetValue(stValorRegistro, stDato)
+        rkRegistro.Close()
     End Sub
     ''' <summary>
     ''' Writes under HKEY_LOCAL_MACHINE to the subkey found by BuscarRegistroP0W. It does nothing
@@ -65,14 +64,13 @@ Public Class DelRegistro
         Dim stRutaPrograma_Reg As String
         Dim entrega As String = Nothing
 
-        regTmp = Nothing
         p0wSubllave = Nothing
-        regTmp = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(stRutozky)
+        regTmp = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(stRutaRaiz)
         Try
             arrayKeys = regTmp.GetSubKeyNames()
 
             For i = 0 To UBound(arrayKeys)
-                stRutaRegistro = stRutozky & "\" & arrayKeys(i)
+                stRutaRegistro = stRutaRaiz & "\" & arrayKeys(i)
                 regPath = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(stRutaRegistro)
                 Try
                     stRutaPrograma_Reg = regPath.GetValue("Ruta").ToString()
