@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class DashBoard
 
-	Dim blAnchote As Boolean = True
+	Dim blMenuAncho As Boolean = True
 	Dim objControl As Windows.Forms.Control
 	Dim shUltimoTop, shUltimoPadre, shAnchoPanelMnu As Int16
 
@@ -337,21 +337,21 @@ Public Class DashBoard
 		Dim miutil As New Utilerias
 		Dim c, lgIncremento, lgInicial, lgFinal As Int16
 
-		Const chispas As Int16 = 5 'Cuando llega a esto (chispas), se detiene. Se cuenta desde la izquierda.
+		Const AnchoMinimo As Int16 = 5 'Cuando llega a este ancho, se detiene. Se cuenta desde la izquierda.
 
-		' blAnchote starts True, so the first call collapses the menu.
-		blAnchote = Not (blAnchote)
+		' blMenuAncho starts True, so the first call collapses the menu.
+		blMenuAncho = Not (blMenuAncho)
 
 		objControl = mvForm.Controls(mvNombrePanelPrincipal).Controls(mvNombrePanelMenu)
 
-		If blAnchote Then
+		If blMenuAncho Then
 			lgIncremento = 20
-			lgInicial = chispas + lgIncremento
+			lgInicial = AnchoMinimo + lgIncremento
 			lgFinal = shAnchoPanelMnu
 		Else
 			lgIncremento = -20
 			lgInicial = shAnchoPanelMnu + lgIncremento
-			lgFinal = chispas
+			lgFinal = AnchoMinimo
 		End If
 
 		For c = lgInicial To lgFinal Step lgIncremento
