@@ -2,8 +2,8 @@ Imports System.Drawing
 Imports System.Drawing.Drawing2D
 Public Class Efectos
 
-    Private Declare Function CreateRoundRectRgn Lib "Gdi32.dll" Alias _
-     "CreateRoundRectRgn" (ByVal nLeftRect As Integer, ByVal nTopRect As _
+    Private Declare Function CreateRoundRectRgn Lib "Gdi32.dll" _
+     (ByVal nLeftRect As Integer, ByVal nTopRect As _
      Integer, ByVal nRightRect As Integer, ByVal nBottomRect As Integer, _
      ByVal nWidthEllipse As Integer, ByVal nHeightEllipse As Integer) _
      As IntPtr
@@ -14,17 +14,17 @@ Public Class Efectos
     ''' Casts every child control to MdiClient and skips the ones that fail, so only the MDI client
     ''' area gets recoloured.
     ''' </summary>
-    Public Sub ColorDeFondoMDI(ByVal frmMDI As Form, ByVal Colorete As Color)
+    Public Sub ColorDeFondoMDI(ByVal frmMDI As Form, ByVal ColorDeFondo As Color)
         For Each CtlResp As Control In frmMDI.Controls
             Try
                 Dim CtlMDI As MdiClient
                 'Cambia el color del fondo del MDI
                 CtlMDI = CtlResp
-                CtlMDI.BackColor = Colorete
+                CtlMDI.BackColor = ColorDeFondo
             Catch ex As InvalidCastException
             End Try
         Next
-        frmMDI.BackColor = Colorete
+        frmMDI.BackColor = ColorDeFondo
     End Sub
     Public Sub Degradado(ByVal Objeto As Object, ByVal e As System.Windows.Forms.PaintEventArgs, ByVal ColorInicial As Color, ByVal ColorFinal As Color, ByVal Direccion As LinearGradientMode)
         Try

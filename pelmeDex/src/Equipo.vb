@@ -22,16 +22,14 @@ Public Class Equipo
     ''' Returns Nothing on any download failure; the response body is returned untrimmed.
     ''' </summary>
     Public Function IPpublica() As String
-        Dim sa As String = Nothing
+        Dim stIP As String = Nothing
         Try
             Dim server As New System.Net.WebClient
-            Dim resultado As String
-            resultado = server.DownloadString("http://ip.example/ip/ip.php")
-            sa = resultado
+            stIP = server.DownloadString("http://ip.example/ip/ip.php")
         Catch ex As Exception
 
         End Try
-        Return sa
+        Return stIP
     End Function
     ''' <summary>
     ''' GetSystemTime reads UTC, so this is the 0-999 millisecond part of the current second.

@@ -42,7 +42,7 @@ Public Class TreeModulos
             End If
         Next
     End Sub
-    Private Sub MarcarDescarcar(ByVal Nodo As TreeNode, ByVal blValor As Boolean)
+    Private Sub MarcarDesmarcar(ByVal Nodo As TreeNode, ByVal blValor As Boolean)
         If Nodo.GetNodeCount(False) > 0 Then
             MarcaDesmarcaHijos(Nodo, blValor)
         End If
@@ -109,14 +109,14 @@ Public Class TreeModulos
                     Beep()
                     e.Node.Checked = False
                 Else
-                    Call MarcarDescarcar(e.Node, True)
+                    Call MarcarDesmarcar(e.Node, True)
                 End If                                      'marcar todos los hijos
             Else
-                Call MarcarDescarcar(e.Node, True)
+                Call MarcarDesmarcar(e.Node, True)
             End If
         Else
             ' Unchecking clears the whole subtree.
-            Call MarcarDescarcar(e.Node, False)
+            Call MarcarDesmarcar(e.Node, False)
         End If
     End Sub
 

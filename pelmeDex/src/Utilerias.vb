@@ -6,7 +6,7 @@ Public Class Utilerias
     ''' Blocks the calling thread; Short caps the delay at 32767 ms.
     ''' </summary>
     Public Sub Sleep(ByVal Milisegundos As Short)
-        Thread.Sleep(CInt(Milisegundos)) 'Manda un retardo de Milisegundos
+        Thread.Sleep(Milisegundos) 'Manda un retardo de Milisegundos
     End Sub
 
 End Class
