@@ -28,14 +28,11 @@ Public Class CamposBinPZ
             ' The output file is recreated empty because every chunk is appended. When no records
             ' match, the result is an empty file and the function still returns True.
             If File.Exists(conOtroNombre) Then File.Delete(conOtroNombre)
-            Dim PrmTMP As New FileStream(conOtroNombre, FileMode.Create)
-            PrmTMP.Close()
-            Dim con_lleno As Integer = 0
+            Dim fsArchivo As New FileStream(conOtroNombre, FileMode.Create)
+            fsArchivo.Close()
             While Registros.Read
                 deBdD.ExtraerArchivoBLOB(CType(Registros(campoTexto), Byte()), rutaTMP)
-                Dim elTam As Integer = CInt(FileLen(rutaTMP))
-                Dim ByteTMP As Byte() = My.Computer.FileSystem.ReadAllBytes(rutaTMP)
-                My.Computer.FileSystem.WriteAllBytes(conOtroNombre, ByteTMP, True)
+                My.Computer.FileSystem.WriteAllBytes(conOtroNombre, My.Computer.FileSystem.ReadAllBytes(rutaTMP), True)
                 ' Lets the screen repaint between chunks, so other UI events can run during the
                 ' extraction.
                 Application.DoEvents()
@@ -70,27 +67,27 @@ End Class
 ''' handlers act on those fields, not on their sender.
 ''' </summary>
 Public Class ComunDeControles
-    Private Dim a As New Controles
-    Private Dim i As Short
-    Private Dim prSuPlantilla As String
-    Private Dim prSuMascara As String
-    Private Dim prPermiteVacio As Boolean
+    Private deControles As New Controles
+    Private i As Short
+    Private prSuPlantilla As String
+    Private prSuMascara As String
+    Private prPermiteVacio As Boolean
     ''' <summary>
     ''' These four arrays run in parallel: one index holds one control's lowercased name and its
     ''' settings.
     ''' </summary>
-    Private Dim prPlantilla() As String = {}
-    Private Dim prPermitirVacio() As Boolean = {}
-    Private Dim prNombres() As String = {}
-    Private Dim prMascara() As String = {}
-    Private Dim unTextB() As System.Windows.Forms.TextBox = {}
-    Private Dim TextB As System.Windows.Forms.TextBox
-    Private Dim unChckB() As System.Windows.Forms.CheckBox = {}
-    Private Dim unRadBt() As System.Windows.Forms.RadioButton = {}
-    Private Dim unCmbBx() As System.Windows.Forms.ComboBox = {}
-    Private Dim ComB As System.Windows.Forms.ComboBox
-    Private Dim unLisBx() As System.Windows.Forms.ListBox = {}
-    Private Dim unDtPck() As System.Windows.Forms.DateTimePicker = {}
+    Private prPlantilla() As String = {}
+    Private prPermitirVacio() As Boolean = {}
+    Private prNombres() As String = {}
+    Private prMascara() As String = {}
+    Private unTextB() As System.Windows.Forms.TextBox = {}
+    Private TextB As System.Windows.Forms.TextBox
+    Private unChckB() As System.Windows.Forms.CheckBox = {}
+    Private unRadBt() As System.Windows.Forms.RadioButton = {}
+    Private unCmbBx() As System.Windows.Forms.ComboBox = {}
+    Private ComB As System.Windows.Forms.ComboBox
+    Private unLisBx() As System.Windows.Forms.ListBox = {}
+    Private unDtPck() As System.Windows.Forms.DateTimePicker = {}
     Private mvFondoGotFocus As Drawing.Color
     Private mvFondoNormal As Drawing.Color
     Private mvTextBoxSinBorde As Boolean = False
@@ -137,7 +134,7 @@ Public Class ComunDeControles
         End If
     End Sub
     Private Sub ComboBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        a.jlEnter(e, prSuPlantilla)
+        deControles.jlEnter(e, prSuPlantilla)
     End Sub
     Private Sub ComboBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         If mvFondoNormal <> Nothing Then
@@ -151,8 +148,8 @@ Public Class ComunDeControles
                 Beep()
                 e.Cancel = True
             ElseIf prSuPlantilla = "9" Then
-                Dim b As New Cadenas
-                If b.jlVal(ComB.Text) = 0 Then
+                Dim objCadenas As New Cadenas
+                If objCadenas.jlVal(ComB.Text) = 0 Then
                     Beep()
                     e.Cancel = True
                 End If
@@ -160,16 +157,16 @@ Public Class ComunDeControles
         End If
     End Sub
     Private Sub CheckBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        a.jlEnter(e, "")
+        deControles.jlEnter(e, "")
     End Sub
     Private Sub DateTimePicker_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        a.jlEnter(e, "")
+        deControles.jlEnter(e, "")
     End Sub
     Public Sub ListBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        a.jlEnter(e, "")
+        deControles.jlEnter(e, "")
     End Sub
-    Private Sub RadioButton3_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        a.jlEnter(e, "")
+    Private Sub RadioButton_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+        deControles.jlEnter(e, "")
     End Sub
     Private Sub TextBox_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         TextB = CType(sender, TextBox)
@@ -184,17 +181,17 @@ Public Class ComunDeControles
     End Sub
     Private Sub TextBox_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If Not TextB.Multiline Then
-            a.Teclas(CInt(e.KeyCode))
+            deControles.Teclas(CInt(e.KeyCode))
         End If
     End Sub
     Private Sub TextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        ' In a multiline box Enter (13) is not passed on, so it stays a line break.
+        ' In a multiline box Enter is not passed on, so it stays a line break.
         If TextB.Multiline Then
-            If Asc(e.KeyChar) <> 13 Then
-                a.jlEnter(e, prSuPlantilla)
+            If Asc(e.KeyChar) <> Keys.Enter Then
+                deControles.jlEnter(e, prSuPlantilla)
             End If
         Else
-            a.jlEnter(e, prSuPlantilla)
+            deControles.jlEnter(e, prSuPlantilla)
         End If
     End Sub
     Private Sub TextBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -204,8 +201,8 @@ Public Class ComunDeControles
         If prSuMascara <> Nothing Then
             Dim aux As String = TextB.Text
             If prSuPlantilla = "9" Then
-                Dim a As New Cadenas
-                aux = Format(a.jlVal(aux), prSuMascara)
+                Dim objCadenas As New Cadenas
+                aux = Format(objCadenas.jlVal(aux), prSuMascara)
             Else
                 aux = Format(aux, "")
             End If
@@ -222,8 +219,8 @@ Public Class ComunDeControles
                 Beep()
                 e.Cancel = True
             ElseIf prSuPlantilla = "9" Then
-                Dim b As New Cadenas
-                If b.jlVal(TextB.Text) = 0 Then
+                Dim objCadenas As New Cadenas
+                If objCadenas.jlVal(TextB.Text) = 0 Then
                     Beep()
                     e.Cancel = True
                 End If
@@ -261,7 +258,7 @@ Public Class ComunDeControles
             i = unRadBt.Length
             ReDim Preserve unRadBt(i)
             unRadBt(i) = CType(unControl, RadioButton)
-            AddHandler unRadBt(i).KeyPress, AddressOf RadioButton3_KeyPress
+            AddHandler unRadBt(i).KeyPress, AddressOf RadioButton_KeyPress
             sNombre = unControl.Name.ToLower
         ElseIf TypeOf unControl Is ComboBox Then
             i = unCmbBx.Length
