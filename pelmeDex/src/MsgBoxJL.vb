@@ -49,7 +49,7 @@ Public Class MsgBoxJL
         Dim altoInferior As Int16
         Dim anchoCalculo As Int16
         Dim anchoFrm As Int16
-        Dim CalSize As New System.Drawing.Size()
+        Dim CalSize As System.Drawing.Size
 
         ' Distance from the top of the button row to the bottom edge. This only holds after
         ' Mostrar has placed the buttons.
@@ -214,17 +214,15 @@ Public Class MsgBoxJL
 
         ' Shows N, N-1 … 0, then presses on the next tick. Segundos = 3 presses after about 4
         ' ticks of 1000 ms.
-        lblSegundos.Text = CType(mvSegundos, String)
+        lblSegundos.Text = mvSegundos.ToString
         lblSegundos.Visible = True
-        mvSegundos = CType(mvSegundos - 1, Short)
+        mvSegundos -= 1
 
         If mvSegundos < 0 Then
             ElTimer.Enabled = False
             ' Pulsar el botón Fijo!!!...
             If mvBotonDefault > 0 And mvBotonDefault <= alstBotones.Count Then
-                Dim obj As Button
-                obj = alstBotones.Item(mvBotonDefault - 1)
-                EventoClick(obj, e)
+                EventoClick(alstBotones.Item(mvBotonDefault - 1), e)
             End If
         End If
 
@@ -237,7 +235,7 @@ Public Class MsgBoxJL
         deForm.MoverFormulario(e)
     End Sub
 
-    Private Sub MoverFormularioIdem(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles WinMsg.MouseMove
+    Private Sub MoverFormularioFondo(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles WinMsg.MouseMove
         deForm.MoverFormulario(e)
     End Sub
 
@@ -253,16 +251,13 @@ Public Class MsgBoxJL
     ''' <returns>Devuelve un objeto Tamaño con el ancho y alto necesarios</returns>
     Private Function TamañoCadena(ByVal WinMsgText As String, ByVal WinFnt As Font) As System.Drawing.Size
         Dim grafico As System.Drawing.Graphics = WinMsg.CreateGraphics
-        Dim vrTamaño As System.Drawing.Size
 
         ' Width is capped at the screen working area, so long text wraps instead of growing past
         ' the screen.
         Dim SizeString As System.Drawing.SizeF = grafico.MeasureString(WinMsgText, WinFnt, System.Windows.Forms.SystemInformation.WorkingArea.Width)
         grafico.Dispose()
         ' Convert.ToInt16 rounds the value and throws OverflowException above 32767.
-        vrTamaño = New System.Drawing.Size(Convert.ToInt16(SizeString.Width), Convert.ToInt16(SizeString.Height))
-
-        Return vrTamaño
+        Return New System.Drawing.Size(Convert.ToInt16(SizeString.Width), Convert.ToInt16(SizeString.Height))
 
     End Function
 
@@ -408,8 +403,6 @@ Public Class MsgBoxJL
         WinMsg = New Form
         With WinMsg
             .Text = Nothing
-            .StartPosition = FormStartPosition.CenterParent
-            .FormBorderStyle = Windows.Forms.FormBorderStyle.None
             .ShowInTaskbar = False
             .ShowIcon = False
             .Opacity = 1.0
@@ -475,7 +468,7 @@ Public Class MsgBoxJL
 
     Public Function Mostrar() As String
         Dim dato As Short
-        Dim Tamaño_luz As Short
+        Dim AltoMaximo As Short
         Dim CuentaAlstBot As Byte = alstBotones.Count
         Dim oBoton As Button
         Dim PosLeftBoton As Short
@@ -495,7 +488,7 @@ Public Class MsgBoxJL
         For dato = 0 To CuentaAlstBot - 1
             oBoton = alstBotones.Item(dato)
             ' Every button in the row gets the height of the tallest one.
-            If oBoton.Height > Tamaño_luz Then Tamaño_luz = oBoton.Height
+            If oBoton.Height > AltoMaximo Then AltoMaximo = oBoton.Height
         Next
 
         ' Ajustamos los botones al tamaño
@@ -512,7 +505,7 @@ Public Class MsgBoxJL
             If dato + 1 = mvBotonDefault Then WinMsg.AcceptButton = oBoton
             If dato + 1 = mvBotonCancel Then WinMsg.CancelButton = oBoton
 
-            oBoton.Height = Tamaño_luz
+            oBoton.Height = AltoMaximo
             oBoton.Left = PosLeftBoton
             oBoton.Top = WinMsg.Height - oBoton.Height - 15
 
