@@ -67,8 +67,7 @@ Public Class deFormularios
     ''' btnCerrar, so it needs btnCerrar as well.
     ''' </summary>
     Public Sub BordeFormularioMDI(ByVal frmMDI As Form, Optional ByVal btnCerrar As Button = Nothing, Optional ByVal btnMinimizar As Button = Nothing)
-        Dim formulario As Form = frmMDI
-        With formulario
+        With frmMDI
             .ControlBox = False
             .FormBorderStyle = FormBorderStyle.None
             .Width = SystemInformation.WorkingArea.Width
@@ -136,14 +135,14 @@ Public Class deFormularios
     ''' </summary>
     Public Sub BordeFormulario()
         Dim AnchoBoton As Byte
-        Dim AltoBoton As Byte
+        Dim ArribaBoton As Byte
         Dim BordeDer As Byte
         Dim separahor As Short
         Dim vAncho As Short
         Dim vAlto As Short
 
-        Dim frmTop As Label = New Label()
-        AltoBoton = 2
+        Dim lblMarco As Label = New Label()
+        ArribaBoton = 2
         AnchoBoton = 25
         BordeDer = 3
         With mvFormulario
@@ -167,7 +166,7 @@ Public Class deFormularios
                 .BringToFront()
                 .Name = "BotonCerrar"
                 .Text = "X"
-                .Top = AltoBoton
+                .Top = ArribaBoton
                 .Width = AnchoBoton
                 .FlatStyle = Windows.Forms.FlatStyle.Standard
                 .UseVisualStyleBackColor = True
@@ -181,7 +180,7 @@ Public Class deFormularios
             With BotonMinimizar
                 .Name = "BotonMinimizar"
                 .Text = "_"
-                .Top = AltoBoton
+                .Top = ArribaBoton
                 .Width = AnchoBoton
                 .FlatStyle = Windows.Forms.FlatStyle.Standard
                 .UseVisualStyleBackColor = True
@@ -201,7 +200,7 @@ Public Class deFormularios
             .Left = 1
             .Top = 1
             .TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-            .Font = New System.Drawing.Font(New System.Drawing.FontFamily("Microsoft Tai Le"), CType(10, Single), CType(System.Drawing.FontStyle.Regular, System.Drawing.FontStyle))
+            .Font = New System.Drawing.Font(New System.Drawing.FontFamily("Microsoft Tai Le"), 10, System.Drawing.FontStyle.Regular)
             .Width = IIf(mvBotones, separahor, mvFormulario.Width - 2)
             .Height = 25
             .BorderStyle = Windows.Forms.BorderStyle.FixedSingle
@@ -212,14 +211,14 @@ Public Class deFormularios
 
         ' Inner frame below the title bar. It is added last, so it sits behind the controls
         ' already on the form.
-        With frmTop
+        With lblMarco
             .Top = lblTitulo.Height
             .Left = 1
             .Height = mvFormulario.Height - lblTitulo.Height - 2
             .Width = mvFormulario.Width - 2
             .BorderStyle = Windows.Forms.BorderStyle.FixedSingle
             .BackColor = mvFormulario.BackColor
-            Me.mvFormulario.Controls.Add(frmTop)
+            Me.mvFormulario.Controls.Add(lblMarco)
         End With
     End Sub
 
@@ -232,8 +231,8 @@ Public Class deFormularios
         Dim byEstatus As Byte = 0
         byEstatus = frm.WindowState
 
-        If byEstatus = 1 Then
-            byEstatus = 0
+        If byEstatus = FormWindowState.Minimized Then
+            byEstatus = FormWindowState.Normal
             frm.WindowState = byEstatus
         End If
 
@@ -259,12 +258,12 @@ Public Class deFormularios
         End If
         With deINI
             .EscribeIni(frm.Name, "Título", frm.Text, stArchivoIni)
-            frm.Left = Val(.LeerInicialesDelIni(frm.Name, "Izquierda", CType("0", String), stArchivoIni))
-            frm.Top = Val(.LeerInicialesDelIni(frm.Name, "Arriba", CType("0", String), stArchivoIni))
-            byEstatus = Val(.LeerInicialesDelIni(frm.Name, "Estatus", CType(0, String), stArchivoIni))
+            frm.Left = Val(.LeerInicialesDelIni(frm.Name, "Izquierda", "0", stArchivoIni))
+            frm.Top = Val(.LeerInicialesDelIni(frm.Name, "Arriba", "0", stArchivoIni))
+            byEstatus = Val(.LeerInicialesDelIni(frm.Name, "Estatus", "0", stArchivoIni))
             ' A stored minimised state opens the form as normal. A maximised state is kept.
-            If byEstatus = 1 Then
-                byEstatus = 0
+            If byEstatus = FormWindowState.Minimized Then
+                byEstatus = FormWindowState.Normal
             End If
             frm.WindowState = byEstatus
             If blLeerTamaños Then

@@ -10,7 +10,7 @@ Imports System.Runtime.InteropServices
 Public Class yFormularios
     'Permitir mover formulario al clickear y arrastrar un lugar en el cual no existe un componente
     Private Declare Sub ReleaseCapture Lib "user32.DLL" ()
-    Private Declare Sub SendMessage Lib "user32.DLL" Alias "SendMessage" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer)
+    Private Declare Sub SendMessage Lib "user32.DLL" (ByVal hWnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer)
     Private Const WM_SYSCOMMAND = &H112
     ''' <summary>
     ''' Sent as the wParam of WM_SYSCOMMAND, this hands the drag to the system's own window-move
@@ -192,9 +192,9 @@ Public Class yFormularios
     ''' </summary>
     Public Sub BordeFormulario(Optional ConBotonCerrar As Boolean = True, Optional ConBotonMinimizar As Boolean = True)
         Dim Contenedor As New Label
-        Dim lAnchoBotones As Byte = 3
-        Dim liAnchoBotones As Byte = 25
-        Dim liIzquierda As Short = mvFormulario.Width - lAnchoBotones
+        Dim bySeparacion As Byte = 3
+        Dim byAnchoBotones As Byte = 25
+        Dim liIzquierda As Short = mvFormulario.Width - bySeparacion
         With mvFormulario
             .KeyPreview = True
             .ControlBox = False
@@ -202,10 +202,10 @@ Public Class yFormularios
             ' The buttons are added before the full-width title label. Controls added earlier sit
             ' above later ones, so this order keeps the buttons visible over the label.
             If ConBotonCerrar Then
-                PropiedadesBoton(BotonCerrar, "BotonCerrar", "X", liIzquierda, liAnchoBotones, lAnchoBotones)
+                PropiedadesBoton(BotonCerrar, "BotonCerrar", "X", liIzquierda, byAnchoBotones, bySeparacion)
             End If
             If ConBotonMinimizar Then
-                PropiedadesBoton(BotonMinimizar, "BotonMinimizar", "_", liIzquierda, liAnchoBotones, lAnchoBotones)
+                PropiedadesBoton(BotonMinimizar, "BotonMinimizar", "_", liIzquierda, byAnchoBotones, bySeparacion)
             End If
             With lblTitulo
                 .Name = "lbTitulo"
