@@ -15,12 +15,12 @@ Public Class frmDatosDeConexion
     Public stElIni As String
 
     Private Sub frmDatosDeConexion_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim X As Label
+        Dim lblMarco As Label
 
         ' The form has no border, so this label, inset one pixel, draws one. It is added last, so
         ' it sits behind the designer's controls. Its size is fixed at load time.
-        X = New Label
-        With X
+        lblMarco = New Label
+        With lblMarco
             .Top = 1
             .Left = 1
             .Width = Me.Width - 2
@@ -28,7 +28,7 @@ Public Class frmDatosDeConexion
             .BackColor = Me.BackColor
             .BorderStyle = BorderStyle.FixedSingle
         End With
-        Me.Controls.Add(X)
+        Me.Controls.Add(lblMarco)
         With Me
             txtServidor.Tag = deBdD.cRuta
             txtUsuario.Tag = deBdD.cUsuario
@@ -71,21 +71,21 @@ Public Class frmDatosDeConexion
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim jlcn As Conexion
-        Dim fichero As String
+        Dim stSeccion As String
         Dim jlINI As DeINIs
         Dim elCrypto As Criptografia
 
         If Continuar() = True Then
             jlINI = New DeINIs
-            fichero = "Conexión"
+            stSeccion = "Conexión"
             elCrypto = New Criptografia
             Call PasarAqui()
-            jlINI.EscribeIni(fichero, "Ruta", elCrypto.Encripta(deBdD.cRuta), stElIni)
-            jlINI.EscribeIni(fichero, "Usuario", elCrypto.Encripta(deBdD.cUsuario), stElIni)
+            jlINI.EscribeIni(stSeccion, "Ruta", elCrypto.Encripta(deBdD.cRuta), stElIni)
+            jlINI.EscribeIni(stSeccion, "Usuario", elCrypto.Encripta(deBdD.cUsuario), stElIni)
             ' An empty password is written as the literal "DATO VACIO", never as an empty value.
-            jlINI.EscribeIni(fichero, "Contraseña", elCrypto.Encripta(IIf(deBdD.cPassword.Trim = Nothing, "DATO VACIO", deBdD.cPassword)), stElIni)
-            jlINI.EscribeIni(fichero, "Puerto", elCrypto.Encripta(deBdD.cPuerto.ToString), stElIni)
-            jlINI.EscribeIni(fichero, "Base de datos a usar", elCrypto.Encripta(deBdD.cMiBase), stElIni)
+            jlINI.EscribeIni(stSeccion, "Contraseña", elCrypto.Encripta(IIf(deBdD.cPassword.Trim = Nothing, "DATO VACIO", deBdD.cPassword)), stElIni)
+            jlINI.EscribeIni(stSeccion, "Puerto", elCrypto.Encripta(deBdD.cPuerto.ToString), stElIni)
+            jlINI.EscribeIni(stSeccion, "Base de datos a usar", elCrypto.Encripta(deBdD.cMiBase), stElIni)
             jlcn = New Conexion
             jlcn.GuardaEnODBCs(deBdD, "Software\ODBC\ODBC.INI\myodbc3-test")
             If blEntrando Then
