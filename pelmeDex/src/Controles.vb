@@ -32,11 +32,11 @@ Public Class Controles
     ''' <remarks></remarks>
     Sub jlEnter(ByRef Tecla As KeyPressEventArgs, Optional ByVal Plantilla As String = "")
 
-        Dim stAscii As Short
+        Dim shAscii As Short
 
-        stAscii = Asc(Tecla.KeyChar)
+        shAscii = Asc(Tecla.KeyChar)
 
-        If stAscii = 13 Then
+        If shAscii = Keys.Enter Then
 
             Tecla.Handled = True
             SendKeys.Send("{TAB}")
@@ -60,12 +60,12 @@ Public Class Controles
                             Tecla.Handled = True
                         End If
                     Case "9"
-                        If Not (stAscii = 8 Or stAscii = 46 Or stAscii = 45 Or (stAscii >= 48 And stAscii <= 57)) Then
+                        If Not (shAscii = 8 Or shAscii = 46 Or shAscii = 45 Or (shAscii >= 48 And shAscii <= 57)) Then
                             Tecla.KeyChar = Chr(27)
                             Beep()
                         End If
                     Case "T"
-                        If Not (stAscii = 8 Or stAscii = 46 Or (stAscii >= 48 And stAscii <= 58)) Then
+                        If Not (shAscii = 8 Or shAscii = 46 Or (shAscii >= 48 And shAscii <= 58)) Then
                             Tecla.KeyChar = Chr(27)
                             Beep()
                         End If
@@ -145,9 +145,9 @@ Public Class Controles
     ''' <remarks></remarks>
     Sub Teclas(ByVal KeyCode As Integer)
 
-        If KeyCode = 38 Then    'Tecla Arriba
+        If KeyCode = Keys.Up Then
             SendKeys.Send("+{TAB}") 'ShiftTab
-        ElseIf KeyCode = 40 Then    'Tecla Abajo
+        ElseIf KeyCode = Keys.Down Then
             SendKeys.Send("{TAB}")  'Tab
         End If
 
