@@ -4,7 +4,6 @@ Public Class CapaNegocio
 
     Private Sub CargarDetalle(ByVal IdRemision As Integer)
         Dim frm As frmInicial = frmInicial
-        Dim Reg As OdbcDataReader = Nothing
         ' The field order fixes the grid column indexes used elsewhere: 1 Producto, 2 Cantidad, 4
         ' PrecioNeto, 5 Importe, 6 IdMarca, 8 AutoInc. A line whose product has no brand gets
         ' IdMarca 0 instead of NULL.
@@ -38,7 +37,7 @@ Public Class CapaNegocio
         frm = Nothing
     End Sub
 
-    Private Sub DivideRemision1_(ByVal elGrid As DataGridView, ByVal shRen As Short, ByVal ConFactura As Boolean, ByRef dbIVA As Double, ByRef dbIEPS As Double)
+    Private Sub CopiarRenglon(ByVal elGrid As DataGridView, ByVal shRen As Short, ByVal ConFactura As Boolean, ByRef dbIVA As Double, ByRef dbIEPS As Double)
         'Copia el renglón=shRen del grid DtgDetalle --> elGrid
         Dim dbIVAImpAd As Double
         Dim dbImporte As Double
@@ -54,67 +53,62 @@ Public Class CapaNegocio
             For sCol = 0 To .Columns.Count - 1
                 .Item(sCol, sRen).Value = frmInicial.dtgDetalle.Item(sCol, shRen).Value
             Next
-            Prod = Nothing
             ' Only the row just added: earlier rows already hold their net price and were counted.
-            For sRen = .RowCount - 1 To .RowCount - 1
-                Dim strProd As String = .Item(1, sRen).Value
-                Dim fCant As Single = .Item(2, sRen).Value
-                Dim dbPrecio As Double = .Item(4, sRen).Value
-                ' Backslashes and single quotes are doubled so the product key stays inside one
-                ' string literal.
-                If AbrirConsulta(Prod, "productos WHERE Clave = '" & Replace(Replace(strProd, "\", "\\"), "'", "''") & "' LIMIT 1", "IVA, ImpuestoAd", True) Then
-                    Dim sgIVA As Single = Prod.Item(0),
-                        sgIEPS As Single = Prod.Item(1)
-                    ' IVA and ImpuestoAd are stored as percentages, so 16 becomes the factor 0.16.
-                    If sgIEPS > 0 Then
-                        sgIEPS /= 100       ' Entre 100 para manejarlo como factor
+            Dim strProd As String = .Item(1, sRen).Value
+            Dim fCant As Single = .Item(2, sRen).Value
+            Dim dbPrecio As Double = .Item(4, sRen).Value
+            ' Backslashes and single quotes are doubled so the product key stays inside one
+            ' string literal.
+            If AbrirConsulta(Prod, "productos WHERE Clave = '" & Replace(Replace(strProd, "\", "\\"), "'", "''") & "' LIMIT 1", "IVA, ImpuestoAd", True) Then
+                Dim sgIVA As Single = Prod.Item(0),
+                    sgIEPS As Single = Prod.Item(1)
+                ' IVA and ImpuestoAd are stored as percentages, so 16 becomes the factor 0.16.
+                If sgIEPS > 0 Then
+                    sgIEPS /= 100       ' Entre 100 para manejarlo como factor
+                End If
+                If sgIVA > 0 Then
+                    sgIVA /= 100        ' Para manejarlo como factor
+                End If
+                ' Only invoiced-brand lines have their price taken net of taxes. For example,
+                ' 125.28 with IEPS 8 and IVA 16 gives 125.28 / 1.08 = 116, then 116 / 1.16 =
+                ' 100. Ticket lines keep their price as is.
+                If ConFactura Then
+                    If sgIEPS > 0 Then  ' Hay que desglosar el precio
+                        dbPrecio /= (1 + sgIEPS)    ' Precio SIN Imp Adic
                     End If
                     If sgIVA > 0 Then
-                        sgIVA /= 100        ' Para manejarlo como factor
-                    End If
-                    ' Only invoiced-brand lines have their price taken net of taxes. For example,
-                    ' 125.28 with IEPS 8 and IVA 16 gives 125.28 / 1.08 = 116, then 116 / 1.16 =
-                    ' 100. Ticket lines keep their price as is.
-                    If ConFactura Then
-                        If sgIEPS > 0 Then  ' Hay que desglosar el precio
-                            dbPrecio /= (1 + sgIEPS)    ' Precio SIN Imp Adic
-                        End If
-                        If sgIVA > 0 Then
-                            dbPrecio /= (1 + sgIVA)
-                        End If
-                    End If
-                    .Item(4, sRen).Value = Format(dbPrecio, cApp.FormatoMoneda)
-                    .Item(5, sRen).Value = Format(dbPrecio * fCant, cApp.FormatoMoneda)
-                    ' IEPS is added before IVA is computed, so IEPS is part of the IVA base. With
-                    ' quantity 1 and price 100, IEPS is 8 and IVA is 108 * 0.16 = 17.28.
-                    If sgIEPS > 0 Then
-                        dbImporte = dbPrecio * fCant
-                        dbIVAImpAd = dbImporte * sgIEPS
-                        dbIEPS += dbIVAImpAd
-                        dbPrecio += dbPrecio * sgIEPS
-                    End If
-                    If sgIVA > 0 Then                                                    ' NO hay que desglosar el precio
-                        dbImporte = dbPrecio * fCant
-                        dbIVAImpAd = dbImporte * sgIVA
-                        dbIVA += dbIVAImpAd
+                        dbPrecio /= (1 + sgIVA)
                     End If
                 End If
-                Prod.Close()
-            Next
+                .Item(4, sRen).Value = Format(dbPrecio, cApp.FormatoMoneda)
+                .Item(5, sRen).Value = Format(dbPrecio * fCant, cApp.FormatoMoneda)
+                ' IEPS is added before IVA is computed, so IEPS is part of the IVA base. With
+                ' quantity 1 and price 100, IEPS is 8 and IVA is 108 * 0.16 = 17.28.
+                If sgIEPS > 0 Then
+                    dbImporte = dbPrecio * fCant
+                    dbIVAImpAd = dbImporte * sgIEPS
+                    dbIEPS += dbIVAImpAd
+                    dbPrecio += dbPrecio * sgIEPS
+                End If
+                If sgIVA > 0 Then                                                    ' NO hay que desglosar el precio
+                    dbImporte = dbPrecio * fCant
+                    dbIVAImpAd = dbImporte * sgIVA
+                    dbIVA += dbIVAImpAd
+                End If
+            End If
+            Prod.Close()
             Prod = Nothing
         End With
     End Sub
 
-    Private Sub DivideRemision2_(ByVal elGrid As DataGridView, ByVal etqSubt As Label, ByRef dbSuma As Double)
-        Dim imp As Double
+    Private Sub SumarSubtotal(ByVal elGrid As DataGridView, ByVal etqSubt As Label, ByRef dbSuma As Double)
         Dim sRen As Short
         With elGrid
             dbSuma = 0
             For sRen = 0 To .RowCount - 1
-                ' Column 5 holds the amount written by DivideRemision1_, so this subtotal excludes
+                ' Column 5 holds the amount written by CopiarRenglon, so this subtotal excludes
                 ' taxes.
-                imp = .Item(5, sRen).Value
-                dbSuma += imp
+                dbSuma += .Item(5, sRen).Value
             Next
             etqSubt.Text = Format(dbSuma, cApp.FormatoMoneda)
         End With
@@ -143,13 +137,13 @@ Public Class CapaNegocio
             ' Any brand other than the invoiced one, including 0 for a missing brand, goes to the
             ' ticket part.
             If Marca = cApp.IdMarcaXfacturas Then
-                DivideRemision1_(frmInicial.dtgDetalleFac, sRen, True, dbIVAFac, dbIEPSFac)
+                CopiarRenglon(frmInicial.dtgDetalleFac, sRen, True, dbIVAFac, dbIEPSFac)
             Else
-                DivideRemision1_(frmInicial.dtgDetalleTck, sRen, False, dbIVATck, dbIEPSTck)
+                CopiarRenglon(frmInicial.dtgDetalleTck, sRen, False, dbIVATck, dbIEPSTck)
             End If
         Next
-        DivideRemision2_(frm.dtgDetalleFac, frm.lblSubTFac, dbSumaFac)
-        DivideRemision2_(frm.dtgDetalleTck, frm.lblSubTTck, dbSumaTck)
+        SumarSubtotal(frm.dtgDetalleFac, frm.lblSubTFac, dbSumaFac)
+        SumarSubtotal(frm.dtgDetalleTck, frm.lblSubTTck, dbSumaTck)
         frm.lblIVAFac.Text = Format(dbIVAFac, cApp.FormatoMoneda)
         frm.lblIEPSFac.Text = Format(dbIEPSFac, cApp.FormatoMoneda)
         ' Each total is its subtotal plus that part's own IVA and IEPS.
@@ -160,10 +154,10 @@ Public Class CapaNegocio
         frm = Nothing
     End Sub
 
-    Private Sub Iniciale()
-        Dim Cual As New Inicial
-        Cual.Inicia()
-        Cual = Nothing
+    Private Sub Iniciar()
+        Dim deInicial As New Inicial
+        deInicial.Inicia()
+        deInicial = Nothing
     End Sub
 
     Private Function ValidarRemision(ByVal drReg As OdbcDataReader) As Boolean
@@ -177,15 +171,15 @@ Public Class CapaNegocio
             ' already invoiced.
             If drReg("Facturada") > 0 Then
                 bContinuar = False
-                Dim _Folio As Integer = 0
-                Dim _Serie As String = Nothing
+                Dim inFolio As Integer = 0
+                Dim stSerie As String = Nothing
                 ' The same reader is reused for the invoice query, so after this call drReg no
                 ' longer holds the delivery note.
                 If AbrirConsulta(drReg, "facturas WHERE Id = " & drReg("Facturada").ToString & " LIMIT 1", "Serie, Factura", True) Then
-                    _Serie = drReg("Serie")
-                    _Folio = drReg("Factura")
+                    stSerie = drReg("Serie")
+                    inFolio = drReg("Factura")
                 End If
-                jlMsgBox("Esta remisión ya fue facturada con el folio" & vbCrLf & _Serie & _Folio.ToString & vbCrLf & "No procede el movimiento", "ERROR", Nothing, MessageBoxIcon.None, 0, 1, 2, True)
+                jlMsgBox("Esta remisión ya fue facturada con el folio" & vbCrLf & stSerie & inFolio.ToString & vbCrLf & "No procede el movimiento", "ERROR", Nothing, MessageBoxIcon.None, 0, 1, 2, True)
             End If
         End If
         'Checa el total de renglones que hay para cada marca; si hay cero en cualquiera de la marcas, es que NO hay productos de ambas marcas (13-Mayo-2010)
@@ -257,7 +251,7 @@ Public Class CapaNegocio
             End With
         Else
             jlMsgBox("La remisión indicada no existe. Favor de rectificar los datos", "Alerta", Nothing, MessageBoxIcon.None, 0, 1, 2, True)
-            Iniciale()
+            Iniciar()
         End If
         frm = Nothing
     End Sub
