@@ -5,11 +5,11 @@ Public Class CapaNegRemisiones
     Private deFols As New Foliaje
     Private prFolioFac As Integer = 0
     Private prFolioTck As Integer = 0
-    Private xVarFolio As Integer
-    Private lnFolioX As Integer
+    Private prFolioNuevo As Integer
+    Private lnFolioMovto As Integer
     Private prSerieFac As String = Nothing
     Private prSerieTck As String = Nothing
-    Private xVarSerie As String
+    Private prSerieNueva As String
 
     Private Sub CalculaEdoCta(ByVal lnId As Long, ByVal stTabla As String, _
                               ByVal stSaldos As String)
@@ -109,7 +109,7 @@ Public Class CapaNegRemisiones
         drMovto = Nothing
     End Sub
 
-    Private Sub CancelarRemisionOrig(ByVal drRemichion As OdbcDataReader)
+    Private Sub CancelarRemisionOrig(ByVal drRemision As OdbcDataReader)
         'Fecha de hoy
         'Cancelar las partidas con las existencias
         'Detener el proceso de entrada en las cuentas por Cob
@@ -119,16 +119,16 @@ Public Class CapaNegRemisiones
         Dim drPro As OdbcDataReader
         Dim stMotivo As String
 
-        lnRemi = drRemichion("Id")
+        lnRemi = drRemision("Id")
 
         'Actualizar la remision
-        deBdD.AgregaCampo("Cancelada", CStr(1), "'")
+        deBdD.AgregaCampo("Cancelada", "1", "'")
         ' The cancelled note keeps no pending balance. Its account effect is reversed by the
         ' charge/payment pair below.
-        deBdD.AgregaCampo("Saldo", CStr(0), "'")
+        deBdD.AgregaCampo("Saldo", "0", "'")
         deBdD.AgregaCampo("MotivoCancelacion", "REMISION PROCESADA EN DOS REMISIONES", "'")
         deBdD.AgregaCampo("FechaCancelacion", Format(Now, cApp.FechasSQL), "'")
-        deBdD.AgregaCampo("Afectada", CStr(1), "'")
+        deBdD.AgregaCampo("Afectada", "1", "'")
         deBdD.AgregaCampo("UsuarioCancelacion", cApp.ClaveUser, "'")
         deBdD.ActualizarRegistro(cApp.cnn, "remisiones", "Id = " & lnRemi.ToString)
         'Las existencias
@@ -140,7 +140,7 @@ Public Class CapaNegRemisiones
                 'Crear Historico de almacen
                 lnHisto = GrabaHistoricoAlmacen(drPro, _
                                      drPartidas("Cantidad"), 0, Now, _
-                                     "CANCELACION REMISION" + Space(1) + drRemichion("Serie") + drRemichion("Factura").ToString + _
+                                     "CANCELACION REMISION" + Space(1) + drRemision("Serie") + drRemision("Factura").ToString + _
                                      "-" + drPartidas("Partida").ToString)
                 ' IdKardexRev is set only when the history row was confirmed as linked to this
                 ' line, so services and failed links leave it empty.
@@ -151,12 +151,12 @@ Public Class CapaNegRemisiones
             End If
         Loop
         'Actualizar el Estado de cuenta (Nuevo saldo y nuevo movimiento)
-        stMotivo = "CANCELACION REMISION " + drRemichion("Serie") + drRemichion("Factura").ToString
+        stMotivo = "CANCELACION REMISION " + drRemision("Serie") + drRemision("Factura").ToString
         ' The charge must come before the payment. Only a charge takes a new folio, and the
-        ' payment reuses lnFolioX, so both movements share one folio. Together they cancel out on
+        ' payment reuses lnFolioMovto, so both movements share one folio. Together they cancel out on
         ' the account, because both carry the same amount.
-        GenerarMovEdoCta(drRemichion, True, stMotivo)
-        GenerarMovEdoCta(drRemichion, False, stMotivo)
+        GenerarMovEdoCta(drRemision, True, stMotivo)
+        GenerarMovEdoCta(drRemision, False, stMotivo)
 
         drPro = Nothing
         drPartidas = Nothing
@@ -268,25 +268,25 @@ Public Class CapaNegRemisiones
         lnID = deFols.Foliar(cApp.cnn, "Foliote", "edoctacli", "Id")
         'Foliar el movto
         If blEsCargo Then
-            ' lnFolioX is a class field. It keeps the charge's folio so that the payment generated
+            ' lnFolioMovto is a class field. It keeps the charge's folio so that the payment generated
             ' next is recorded under the same folio, and GenerarRemision later copies it into
             ' FolioPago.
-            lnFolioX = deFols.Foliar(cApp.cnn, "Movimiento", "edoctacli", "Folio")
+            lnFolioMovto = deFols.Foliar(cApp.cnn, "Movimiento", "edoctacli", "Folio")
         End If
         'Crear el movimiento
         deBdD.AgregaCampo("Id", lnID.ToString, "'")
         deBdD.AgregaCampo("IdMoneda", drRemision("Moneda").ToString, "'")
-        deBdD.AgregaCampo("Folio", lnFolioX.ToString, "'")
+        deBdD.AgregaCampo("Folio", lnFolioMovto.ToString, "'")
         deBdD.AgregaCampo("Fecha", Format(Now, cApp.FechasSQL), "'")
         deBdD.AgregaCampo("Hora", Format(Now, "HH:mm"), "'")
         deBdD.AgregaCampo("Clave", drRemision("Cliente"), "'")
-        deBdD.AgregaCampo("CantidadCargo", IIf(blEsCargo, snMonto.ToString, CStr(0)), "'")
-        deBdD.AgregaCampo("CantidadPago", IIf(blEsCargo, CStr(0), snMonto.ToString), "'")
+        deBdD.AgregaCampo("CantidadCargo", IIf(blEsCargo, snMonto.ToString, "0"), "'")
+        deBdD.AgregaCampo("CantidadPago", IIf(blEsCargo, "0", snMonto.ToString), "'")
         deBdD.AgregaCampo("Concepto", Concepto, "'")
         ' These zeros only fill the row. CalculaEdoCta reads the inserted row by Id and writes the
         ' real balances, so it has to run after AgregarRegistro.
-        deBdD.AgregaCampo("SaldoAnterior", CStr(0), "'")
-        deBdD.AgregaCampo("SaldoActual", CStr(0), "'")
+        deBdD.AgregaCampo("SaldoAnterior", "0", "'")
+        deBdD.AgregaCampo("SaldoActual", "0", "'")
         deBdD.AgregaCampo("Usuario", cApp.ClaveUser, "'")
         deBdD.AgregarRegistro(cApp.cnn, "edoctacli")
         'Tiene que hacerse apartir de este punto: Calculara el saldo
@@ -301,14 +301,14 @@ Public Class CapaNegRemisiones
 
 
         stCliente = frmInicial.lblCliente.Text
-        xVarSerie = frmInicial.txtSerie.Text
+        prSerieNueva = frmInicial.txtSerie.Text
         ' The next folio is the last sales folio for the series plus 1. HazLaRemision reads
-        ' xVarFolio and xVarSerie, so they must be set before it is called.
-        xVarFolio = deFols.UltimoFolioVentas("RE-", xVarSerie) + 1
+        ' prFolioNuevo and prSerieNueva, so they must be set before it is called.
+        prFolioNuevo = deFols.UltimoFolioVentas("RE-", prSerieNueva) + 1
 
-        'El folio puede cambiar si no es la best Option usar la misma serie
-        prSerieFac = xVarSerie
-        prSerieTck = xVarSerie
+        'El folio puede cambiar si no es la mejor opción usar la misma serie
+        prSerieFac = prSerieNueva
+        prSerieTck = prSerieNueva
         Dim inIdDefolio As Integer
         Dim inNvoId As Integer
 
@@ -320,14 +320,14 @@ Public Class CapaNegRemisiones
 
         ' This creates the remisiones row that HazLaRemision then fills with an update.
         ' inIdDefolio is used afterwards to delete the matching defolios row.
-        inNvoId = deFols.FolioParaVentas("RE-", xVarSerie, xVarFolio, "remisiones", 2, inIdDefolio, stCliente, snNvoSubTot)
+        inNvoId = deFols.FolioParaVentas("RE-", prSerieNueva, prFolioNuevo, "remisiones", 2, inIdDefolio, stCliente, snNvoSubTot)
         If blConFactura Then
-            prFolioFac = xVarFolio
+            prFolioFac = prFolioNuevo
         Else
-            prFolioTck = xVarFolio
+            prFolioTck = prFolioNuevo
         End If
         HazLaRemision(dtrRemOrig, inNvoId, blConFactura, IIf(blConFactura, frmInicial.dtgDetalleFac, frmInicial.dtgDetalleTck))
-        'Eliminae el registro de Defolios
+        'Eliminar el registro de Defolios
         deBdD.EjecutarSQL(deBdD, "DELETE FROM defolios WHERE Id = " & inIdDefolio.ToString)
         Dim drNvaRem As OdbcDataReader
         Dim snCant As Double
@@ -342,12 +342,12 @@ Public Class CapaNegRemisiones
             GenerarMovEdoCta(drNvaRem, False, stConcepto)
 
             'Actualizar el FolioDelPago
-            deBdD.EjecutarSQL(deBdD, "UPDATE remisiones SET FolioPago = " & lnFolioX.ToString & " WHERE Id = " & inNvoId.ToString)
+            deBdD.EjecutarSQL(deBdD, "UPDATE remisiones SET FolioPago = " & lnFolioMovto.ToString & " WHERE Id = " & inNvoId.ToString)
             ' This is the same total used for the account movements, so the receivable entry
             ' matches them.
             snCant = drNvaRem("Subtotal") + drNvaRem("IVA") + drNvaRem("ImpuestoAd")
             'Actualizar Las CxC del Cliente en caso de que SE HAYA hecho el cargo
-            deBdD.AgregaCampo("FolioDelPago", lnFolioX.ToString, "'")     '0
+            deBdD.AgregaCampo("FolioDelPago", lnFolioMovto.ToString, "'")     '0
             deBdD.AgregaCampo("Cantidad", snCant.ToString, "'")           '1
             deBdD.AgregaCampo("CantidadReal", snCant.ToString, "'")       '2
             deBdD.AgregaCampo("Remision", inNvoId.ToString, "'")          '3
@@ -383,8 +383,8 @@ Public Class CapaNegRemisiones
         '***********************COMO ES SIN FACTURA******************************
         'Lo primero es tomar los datos de las unidades
         'Las de confianza
-        deBdD.AgregaCampo("Factura", xVarFolio.ToString, "'")
-        deBdD.AgregaCampo("Serie", xVarSerie, "'")
+        deBdD.AgregaCampo("Factura", prFolioNuevo.ToString, "'")
+        deBdD.AgregaCampo("Serie", prSerieNueva, "'")
         CopiaCampo("Cliente", dtrRemOrig)
         deBdD.AgregaCampo("Fecha", Format(Now, cApp.FechasSQL), "'")
         CopiaCampo("Hora", dtrRemOrig)
@@ -423,7 +423,7 @@ Public Class CapaNegRemisiones
         deBdD.ActualizarRegistro(cApp.cnn, "remisiones", "Id = " & IdNuevaRem.ToString)
 
         '***********************************************************************
-        'CreAR las partidas con las existencias
+        'Crear las partidas con las existencias
         'Asiento de ALMACEN
         deBdD.EjecutarSQL(deBdD, "DELETE FROM remisionesdetalle WHERE Id = " & IdNuevaRem.ToString)
 
@@ -475,7 +475,7 @@ Public Class CapaNegRemisiones
                 lnHisto = 0
                 If drProd.HasRows Then lnHisto = GrabaHistoricoAlmacen(drProd, _
                                      0, drPartOrig("Cantidad"), Now, _
-                                     "REMISION " & xVarSerie & xVarFolio.ToString & "-" & (x + 1).ToString)
+                                     "REMISION " & prSerieNueva & prFolioNuevo.ToString & "-" & (x + 1).ToString)
                 deBdD.EjecutarSQL(deBdD, "UPDATE remisionesdetalle SET IdKardex = " & lnHisto.ToString & _
                                   " WHERE AutoInc = " & inIDPartNvo.ToString)
                 'Actualizar CXC
@@ -509,7 +509,7 @@ Public Class CapaNegRemisiones
     Public Function GenerarRemisiones() As Boolean
         Dim blChanged As Boolean
         Dim drRemP As OdbcDataReader
-        Dim msgX As String
+        Dim stMensaje As String
 
         blChanged = False
         ' The note to split is taken from the Tag of txtRemision.
@@ -523,10 +523,10 @@ Public Class CapaNegRemisiones
                 'Generar la Remision por Ticket
                 GenerarRemision(drRemP, False)
                 'Folios de las remisiones
-                msgX = "Nuevas remisiones generadas:" & ControlChars.CrLf & ControlChars.CrLf
-                msgX = msgX & "De la marca «" & frmInicial.txtConFactura.Text & "» : " & prSerieFac & prFolioFac.ToString & ControlChars.CrLf
-                msgX = msgX & "y de la marca «" & frmInicial.txtConTicket.Text & "» : " & prSerieTck & prFolioTck.ToString
-                jlMsgBox(msgX, "Proceso realizado", Nothing, MessageBoxIcon.None, 0, 1, 2, True)
+                stMensaje = "Nuevas remisiones generadas:" & ControlChars.CrLf & ControlChars.CrLf
+                stMensaje = stMensaje & "De la marca «" & frmInicial.txtConFactura.Text & "» : " & prSerieFac & prFolioFac.ToString & ControlChars.CrLf
+                stMensaje = stMensaje & "y de la marca «" & frmInicial.txtConTicket.Text & "» : " & prSerieTck & prFolioTck.ToString
+                jlMsgBox(stMensaje, "Proceso realizado", Nothing, MessageBoxIcon.None, 0, 1, 2, True)
                 blChanged = True
             End If
         End If

@@ -30,10 +30,10 @@ Public Class frmInicial
     End Sub
 
     Private Sub Iniciar()
-        Dim Cual As New Inicial
+        Dim deInicial As New Inicial
 
-        Cual.Inicia()
-        Cual = Nothing
+        deInicial.Inicia()
+        deInicial = Nothing
     End Sub
 
     ''' <summary>
