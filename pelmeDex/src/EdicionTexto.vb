@@ -26,8 +26,7 @@ Public Class EdicionTexto
     End Property
     Public Property Contenido() As String
         Get
-            Dim entrega As String = mvContenido
-            Return entrega
+            Return mvContenido
         End Get
         Set(ByVal Value As String)
             mvContenido = Value
@@ -62,12 +61,12 @@ Public Class EdicionTexto
     ''' </summary>
     Public Function EditarTexto() As Boolean
         Dim entrega As Boolean
-        Dim formlario As deFormularios
+        Dim deFormulario As deFormularios
         Dim frm As New frmEditor
         With frm
             If mvFondoVentana <> Nothing Then .BackColor = mvFondoVentana
-            formlario = New deFormularios
-            With formlario
+            deFormulario = New deFormularios
+            With deFormulario
                 .Formulario = frm
                 ' Without frame buttons, the editor has to close itself.
                 .Botones = False
@@ -102,7 +101,7 @@ Public Class EdicionTexto
                 mvContenido = .artEditor.Text
             End If
             If mvArchivoConfig <> Nothing Then
-                formlario.GrabarCoordenadas(frm, mvArchivoConfig)
+                deFormulario.GrabarCoordenadas(frm, mvArchivoConfig)
             End If
             .Dispose()
         End With
